@@ -1,0 +1,50 @@
+Partial Class AudioMuxer
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents SaveLogfileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ConvertFormatOfCueFileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ButtonImageCopy As System.Windows.Forms.Button
+    Friend WithEvents CheckBoxBlur As System.Windows.Forms.CheckBox
+    Friend WithEvents TrackBarBlur As System.Windows.Forms.TrackBar
+    Friend WithEvents TextBoxBlur As System.Windows.Forms.TextBox
+    Friend WithEvents ButtonThumbnail As System.Windows.Forms.Button
+    Friend WithEvents ContextMenuStripThumbnail As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents AutoGenerateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeleteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ClearAllToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CopyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CopyToAllBeowToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddOnDefaultBackgroundToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FileToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LoadProjectToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveProjectToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ConvertAC3DTSToSPDIFWavFlacToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents ComboBoxFlacLevel As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBoxFlacExport As System.Windows.Forms.CheckBox
+    Friend WithEvents ClearProjectToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveProjectAsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ChangeVolumeOfWavOrFlacFileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents CheckBoxMKVWriteCD As System.Windows.Forms.CheckBox
+    Friend WithEvents ExtractAudioFromMKVToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ButtonCollapseAll As System.Windows.Forms.Button
+    Friend WithEvents ButtonExpandAll As System.Windows.Forms.Button
+    Friend WithEvents ComboBoxQaacQuality As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelQaacQuality As System.Windows.Forms.Label
+    Friend WithEvents ComboBoxQaacType As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBoxMKVReTag As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxUseCurrentSplit As System.Windows.Forms.CheckBox
+    Friend WithEvents DebugLogToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

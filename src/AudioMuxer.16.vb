@@ -575,10 +575,10 @@ Partial Public Class AudioMuxer
                                 ElseIf intSubRow = 1 Then
                                     arrSplit3 = Split(arrSplit2(intSubRow), ",")
                                     intBitRates = UBound(arrSplit3) + 1
-                                    row.Item(3) = Round(arrSplit3(0))
+                                    row.Item(3) = Round(Val(arrSplit3(0)))
                                     For intCount = 1 To 3
                                         intOffset = CInt(Round(intCount * 0.25 * intBitRates))
-                                        row.Item(3 + intCount) = Round(arrSplit3(intOffset))
+                                        row.Item(3 + intCount) = Round(Val(arrSplit3(intOffset)))
                                     Next
                                     row.Item(7) = 0
                                 End If

@@ -107,7 +107,7 @@ Partial Public Class AudioMuxer
             DebugPrint("Info --> DTS Encoder Found: " & glbDTSEncoderOptions & " ; Path: " & glbDTSEncoderPath & " ; Version: " & glbDTSEncoderVersion)
         End If
     End Sub
-    Private Sub AudioMuxer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub AudioMuxer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim bln As Boolean
         Dim strImgPath As String
         Dim strVersionInfo As String = ""

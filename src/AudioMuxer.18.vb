@@ -8,8 +8,8 @@ Imports Microsoft.VisualBasic
 Partial Public Class AudioMuxer
     Inherits System.Windows.Forms.Form
 
-    Private LogReport As DialogLogReport
-    Private ConvertText As DialogConvertText
+    Private LogReport As New DialogLogReport
+    Private ConvertText As New DialogConvertText
     Private glbImageFileTypeIndex As Integer
     Public Shared glbDebugMode As Boolean
 

@@ -21,12 +21,6 @@ Partial Public Class AudioMuxer
 
     Public Shared glbNameOfOutputFile As String
     Public Shared glbDisplayText As String
-    Public Shared glbTagDate As String
-    Public Shared glbTagGenre As String
-    Public Shared glbTagArtist As String
-    Public Shared glbTagAlbum As String
-    Public Shared glbTagTracks As String
-    Public Shared glbTagComment As String
     Public Shared glbTrackTimes As String
     Public Shared glbNameOfImageFile As String
 

@@ -36,7 +36,7 @@ Partial Public Class AudioMuxer
     Public Shared glbMKVChapterFormat As String
     Public Shared glbAudioFiles As Int32
     Public Shared glbAudioDuration As String
-    Public Shared glbBlurValue As Int32
+    Public Shared glbBlurValue As Int32 = 1
     Public Shared glbAACPlus As Boolean
     Public Shared glbMKVCmdLine As String
 

@@ -12,8 +12,8 @@ Partial Public Class AudioMuxer
 	Public Const glbMaxAudioDurationBlankVideo As String = "05:00:00.000"
 	Public Const glbEac3toOK As String = "eac3to processing took"
 	Public Shared jpegCodec As ImageCodecInfo
-	Dim ErrorMessage As DialogErrorMessage
-	Dim StatusReport As DialogStatusReport
+	Dim ErrorMessage As New DialogErrorMessage
+	Dim StatusReport As New DialogStatusReport
 	Public Shared glbReturnString As String
 	Public Shared glbStatusReport As String
 	Public Shared glbNameOfExportDirectory As String

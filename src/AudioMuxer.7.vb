@@ -20,7 +20,6 @@ Partial Public Class AudioMuxer
     Public Shared glbDVDCompatible As Boolean
     Public Shared glbTagFromFile As Boolean
     Public Shared glbTagFromList As String
-    Public Shared glbTagCoverFile As String
     Public Shared AudioListFormat As String
     Public Shared glbFreeDTSPath As String
     Public Shared glbQaacType As String

@@ -3,8 +3,6 @@ Imports System.IO
 Partial Public Class AudioToolBox
     Inherits System.Windows.Forms.Form
 
-    Public Const WavChannelMask_BR          As Integer =  32    '0x000020
-    Public Const WavChannelMask_FRC         As Integer =  128   '0x000080
 
 #Region "Return Media Info as string"
     Public Shared Function GetMediaInfo(ByVal strSourceFile As String, ByVal strInfo As String, ByVal bExtraInfo As Boolean, ByVal bAllInfo As Boolean) As String

@@ -2,7 +2,7 @@ Imports System.IO
 Imports AudioMuxer.AudioMuxer
 
 Partial Public Class AudioToolBox
-    Inherits Form
+    Inherits System.Windows.Forms.Form
 
     Private Sub PrepareAndRunToDoList(ByVal TgtExtension As String)
         Dim BoolOverwrite As Boolean, BoolExtractCore As Boolean, BoolDTSCore As Boolean, BoolDoubleCh7 As Boolean, BoolForceCh6 As Boolean, _

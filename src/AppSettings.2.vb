@@ -109,7 +109,7 @@ Partial Public Class AppSettings
         CheckBoxDTSCDEncoder.Checked = AudioMuxer.glbDTSCDEncoder
 
         If AudioMuxer.glbDTSEncoder = True Or AudioMuxer.glbDTSCDEncoder = True Then
-            CheckBoxSurcodeEncoderProgress.Visible = False
+            CheckBoxSurcodeEncoderProgress.Visible = True
             CheckBoxSurcodeEncoderProgress.Checked = tmpSurcodeEncoderProgress
         Else
             CheckBoxSurcodeEncoderProgress.Visible = False

@@ -387,6 +387,7 @@ Partial Public Class AppSettings
         AudioMuxer.glbQaacType = tmpQaacType
         AudioMuxer.glbQaacQuality = tmpQaacQuality
         AudioMuxer.glbNeroDecoderPath = tmpNeroDecoderPath
+        AudioMuxer.glbNeroAudioDecoder = tmpNeroAudioDecoder
         AudioMuxer.glbBlankVideo = tmpBlankVideo
         AudioMuxer.glbMKVCmdLine = tmpMKVCmdLine
         AudioMuxer.glbSpecWebPath = tmpSpecWebPath

@@ -165,7 +165,7 @@ Partial Class AudioGroupFiles
         Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 16.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AutoSize = True
-        Me.CancelButton = Me.ButtonReturn
+        Me.CancelButton = Me.ButtonCancel
         Me.ClientSize = New System.Drawing.Size(706, 405)
         Me.Controls.Add(Me.ButtonCancel)
         Me.Controls.Add(Me.ButtonUngroup)

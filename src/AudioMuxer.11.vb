@@ -268,13 +268,7 @@ Partial Public Class AudioMuxer
 
                             If xSuccess And xSplitAudioVerified Then
                                 'Reset TreeView
-                                AudioList.Nodes.Clear()
-                                AudioListFormat = ""
-                                glbDVDCompatible = False
-                                glbNameOfCUEFile = ""
-                                glbNameOfCoverFile = ""
-                                glbFirst7xFile = True
-                                glbForceUseDcaDec = False
+                                ClearAudioListTasks()
                                 xSuccess = AddAudioFilesToList(New String() {glbNameOfOutputFile}, False)
                                 If xSuccess Then
                                     'Reposition node to top

@@ -214,7 +214,7 @@ Partial Public Class AudioMuxer
                         If bVideoLineWritten = False Then
                             oMuxBatch.WriteLine("-v_" & Trim(iCounter) & " """ & TxtImageFile & """")
                             ' only add duration on last file
-                            If iIndex = AudioList.Nodes.Count And iNode = AudioList.Nodes(iIndex - 1).Nodes(1).Nodes.Count Then
+                            If iIndex = iIndexLast And iNode = AudioList.Nodes(iIndex - 1).Nodes(1).Nodes.Count Then
 
                                 oMuxBatch.WriteLine("-vduration_" & Trim(iCounter) & " DEFAULT")
 
@@ -393,7 +393,7 @@ Partial Public Class AudioMuxer
                     If bVideoLineWritten = False Then
                         oMuxBatch.WriteLine("-v_" & Trim(Str(iCounter)) & " """ & TxtImageFile & """")
                         ' only add duration on last file
-                        If iIndex = AudioList.Nodes.Count Then
+                        If iIndex = iIndexLast Then
 
                             oMuxBatch.WriteLine("-vduration_" & Trim(Str(iCounter)) & " DEFAULT")
 

@@ -221,6 +221,7 @@ Partial Public Class AudioMuxer
 
                                     If glbMKVExport Then
                                         If glbMKVExportFormat = "AVCHD" Or glbMKVExportFormat = "Blu-ray" Then
+                                            bDirChosen = False
                                             RemoveDirectory(ReturnDirectoryName(.FileName) & "\" & glbMKVExportFormat, bDirChosen, bCanceled)
                                         Else
                                             'check name conflicts but only if output is actually a file like for audio based formats or single layer image format (BDAV).
@@ -541,7 +542,7 @@ Partial Public Class AudioMuxer
         If Not (glbCancel) Then
             'Check glbReturnString
             'in order to decide on result and possible error
-            If glbReturnString.Trim <> "" Then
+            If glbReturnString.Contains(glbQaacOK) Then
                 AudioListFormat = ""
                 glbDVDCompatible = False
                 glbNameOfCUEFile = ""

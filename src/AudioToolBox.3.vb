@@ -47,6 +47,102 @@ Partial Public Class AudioToolBox
         Return bytReturnValue
     End Function
 
+    Public Shared Function ConvertFromLittle(ByVal ParamArray b() As Byte) As Long
+        'Unsigned little endian bytes to a number
+        Dim lngReturnValue As Long = 0
+        Dim j As Integer
+
+        For j = UBound(b) To 0 Step -1
+            lngReturnValue = lngReturnValue * 256 + b(j)
+        Next
+
+        Return lngReturnValue
+    End Function
+
+    Public Shared Function ChangeWAVHeader(ByVal strFile As String, ByVal strArg2 As String) As Boolean
+        'Writes strFile to strArg2 with the RIFF and data sizes set to the real length of the data
+        Return CopyWavData(strFile, strArg2, False)
+    End Function
+
+    Public Shared Function ChangeDTSHeader(ByVal strSource As String, ByVal strTarget As String) As Boolean
+        'Writes the DTS wav strSource to strTarget as a wav (44-byte header) whose data starts at the first 14-bit DTS sync word
+        Return CopyWavData(strSource, strTarget, True)
+    End Function
+
+    Private Shared Function CopyWavData(ByVal strSource As String, ByVal strTarget As String, ByVal bFromDTSSync As Boolean) As Boolean
+        Dim bytHeader() As Byte
+        Dim bytBuffer(1048575) As Byte
+        Dim lngStart, lngEnd, lngSize As Long
+        Dim iRead, i As Integer
+        Dim bFound As Boolean = False
+
+        Try
+            Using reader As New FileStream(strSource, FileMode.Open, FileAccess.Read)
+                'Find the "data" chunk in the header, even when the sizes in the header are wrong
+                ReDim bytHeader(CInt(Math.Min(reader.Length, 65536)) - 1)
+                reader.Read(bytHeader, 0, bytHeader.Length)
+                lngStart = 12
+                Do Until lngStart + 8 > bytHeader.Length OrElse ConvertFromLittle(bytHeader(lngStart), bytHeader(lngStart + 1), bytHeader(lngStart + 2), bytHeader(lngStart + 3)) = 1635017060
+                    lngStart += 1
+                Loop
+                If lngStart + 8 > bytHeader.Length Then Return False
+                lngSize = ConvertFromLittle(bytHeader(lngStart + 4), bytHeader(lngStart + 5), bytHeader(lngStart + 6), bytHeader(lngStart + 7))
+                lngStart += 8
+                lngEnd = reader.Length
+
+                If bFromDTSSync Then
+                    If lngSize > 0 And lngStart + lngSize <= lngEnd Then lngEnd = lngStart + lngSize
+                    'Search FF 1F 00 E8 Fx 07
+                    Do Until bFound Or lngStart + 6 > lngEnd
+                        reader.Seek(lngStart, SeekOrigin.Begin)
+                        iRead = reader.Read(bytBuffer, 0, CInt(Math.Min(bytBuffer.Length, lngEnd - lngStart)))
+                        i = 0
+                        Do Until bFound Or i + 6 > iRead
+                            If bytBuffer(i) = &HFF And bytBuffer(i + 1) = &H1F And bytBuffer(i + 2) = 0 And bytBuffer(i + 3) = &HE8 And (bytBuffer(i + 4) And &HF0) = &HF0 And bytBuffer(i + 5) = &H7 Then
+                                bFound = True
+                            Else
+                                i += 1
+                            End If
+                        Loop
+                        lngStart += i
+                    Loop
+                    If Not bFound Then Return False
+                    bytHeader = New Byte() {&H52, &H49, &H46, &H46, 0, 0, 0, 0, &H57, &H41, &H56, &H45, &H66, &H6D, &H74, &H20, _
+                                            &H10, 0, 0, 0, &H1, 0, &H2, 0, &H44, &HAC, 0, 0, &H10, &HB1, &H2, 0, &H4, 0, &H10, 0, _
+                                            &H64, &H61, &H74, &H61, 0, 0, 0, 0}
+                Else
+                    ReDim Preserve bytHeader(CInt(lngStart) - 1)
+                End If
+
+                'Sizes of RIFF and data
+                Array.Copy(ConvertToLittle(Mod4Gb(bytHeader.Length - 8 + lngEnd - lngStart)), 0, bytHeader, 4, 4)
+                Array.Copy(ConvertToLittle(Mod4Gb(lngEnd - lngStart)), 0, bytHeader, bytHeader.Length - 4, 4)
+
+                Using writer As New FileStream(strTarget, FileMode.Create, FileAccess.Write)
+                    writer.Write(bytHeader, 0, bytHeader.Length)
+                    reader.Seek(lngStart, SeekOrigin.Begin)
+                    Do While lngStart < lngEnd
+                        iRead = reader.Read(bytBuffer, 0, CInt(Math.Min(bytBuffer.Length, lngEnd - lngStart)))
+                        If iRead <= 0 Then Exit Do
+                        writer.Write(bytBuffer, 0, iRead)
+                        lngStart += iRead
+                    Loop
+                End Using
+            End Using
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    Private Sub ShowMainForm()
+        Me.Visible = True
+        If AudioMuxer.glbWindowMinimized Then
+            If Not Owner Is Nothing Then Owner.Visible = True
+            AudioMuxer.glbWindowMinimized = False
+        End If
+    End Sub
+
     Public Function ExtractInfoForMKV(ByVal strInputFile As String) As String
         Dim bPathOK As Boolean
         Dim strLogContent As String = ""

@@ -1,4 +1,4 @@
-Public Class ProgressDTSUpdate
+Public Class ProgressDTSWavUpdate
 
     Dim strFormTitle As String
 
@@ -85,6 +85,7 @@ Public Class ProgressDTSUpdate
         Dim strTemp() As String = Split(glbArgumentString, " | ")
         Dim bReturn As Boolean = AudioToolBox.ChangeDTSHeader(strTemp(0), strTemp(1))
         If bReturn = False Then
+            glbSuccess = False
             MsgBox("An Error occurred during the fixing of the DTS Header", MsgBoxStyle.Exclamation, "Error Message")
         End If
     End Sub

@@ -120,8 +120,10 @@ Partial Public Class ProgressSPDIF
     End Sub
     Private Sub OnErrorReceived(ByVal sender As Object, ByVal xout As System.Diagnostics.DataReceivedEventArgs)
         If Not String.IsNullOrEmpty(xout.Data) Then
-            iProgressCounter = CInt(iProgressTemp + Int(CInt(Val(Mid(xout.Data, 1, InStr(xout.Data, "%", CompareMethod.Binary) - 1))) / 100 * iProgressStep))
-            UpdateProgress()
+            If xout.Data.Contains("%") Then
+                iProgressCounter = CInt(iProgressTemp + Int(CInt(Val(Mid(xout.Data, 1, InStr(xout.Data, "%", CompareMethod.Binary) - 1))) / 100 * iProgressStep))
+                UpdateProgress()
+            End If
             glbReturnString += xout.Data & Chr(13) & Chr(10)
         End If
     End Sub

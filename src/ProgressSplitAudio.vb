@@ -241,6 +241,7 @@ Public Class ProgressSplitAudio
             iProgressMultiplier = 1 / (iNumFiles + 1)
             DisplayText(strOutputFile(iTemp1))
             DebugPrint("Eac3to Split Audio --> " + strArguments)
+            glbReturnString = ""
             RunInBackground("eac3to.exe", False, strArguments)
             iProgressBase = CInt(Round(100 * iProgressMultiplier * (iTemp1 + 1)))
 

@@ -1,4 +1,4 @@
-Public Class ProgressTag
+Public Class ProgressTagFlac
     Dim iProgressCounter As Integer = 0
     Dim iProgressStep As Double = 0.0
     Dim iProgressTemp As Integer = 0
@@ -168,12 +168,13 @@ Public Class ProgressTag
         Dim StrTmp As String
         Dim bTemp As Boolean
         Dim IFileNames As Integer
-        Dim ITagNames As Integer
         Dim iMaxFiles As Integer
         Dim TagFile As IO.StreamReader
         Dim WriteTagFile As IO.StreamWriter
         Dim strAppPath As String
-        Dim strTempString As String
+        Dim strTargetFile As String
+        Dim strCoverFile As String
+        Dim strCUEFile As String
 
         glbReturnString = ""
         strAppPath = glbAppDataPath & "\SoX"
@@ -185,7 +186,7 @@ Public Class ProgressTag
         If bTemp = False Then
             Exit Sub
         End If
-        Dim strInputFiles() As String = Split(glbNameOfInputFile, vbCrLf)
+        Dim strInputFiles() As String = Split(glbNameOfFilesToBeTagged, vbCrLf)
         Dim strTagNames() As String = Split(glbArgumentString, vbCrLf)
         For IFileNames = 0 To UBound(strInputFiles)
             If Trim(strInputFiles(IFileNames)) <> "" Then
@@ -210,16 +211,27 @@ Public Class ProgressTag
                 ' value.
                 BackgroundWorker1.ReportProgress(iProgressCounter)
 
-                If glbTagFromFile = False Then
+                strTargetFile = Trim(strInputFiles(IFileNames))
+                DisplayText(strTargetFile)
+                strCoverFile = ""
+                strCUEFile = ""
+                AudioToolBox.DeleteFile(strAppPath & "\Tag.jpg")
+                AudioToolBox.DeleteFile(strAppPath & "\Tag.txt")
+
+                If glbTagFromFile = True And Trim(strTagNames(IFileNames)).ToLower.EndsWith(".flac") Then
+                    'Flac source: take over its tags and picture
+                    glbArgumentString = "--export-tags-to=Tag.txt --export-picture-to=Tag.jpg"
+                    ' In this mode strTagNames holds source file paths, not tag fields.
+                    glbArgumentString = glbArgumentString & " " & Chr(34) & Trim(strTagNames(IFileNames)) & Chr(34)
+                    ' Export tags to Tag.txt and picture to Tag.jpg
+                    RunInBackground("metaflac.exe", True, glbArgumentString)
+                Else
                     'Flac Tag
+                    AudioToolBox.DeleteFile(strAppPath & "\Tagx.txt")
                     glbArgumentString = "--export-tags-to=Tagx.txt"
-                    glbArgumentString = glbArgumentString & " " & Chr(34) & Trim(strInputFiles(IFileNames)) & Chr(34)
+                    glbArgumentString = glbArgumentString & " " & Chr(34) & strTargetFile & Chr(34)
                     ' Export tags to Tagx.txt
                     RunInBackground("metaflac.exe", True, glbArgumentString)
-                    ' One field (this includes an empty line) means the album-wide values are
-                    ' used. Otherwise at least five fields are required: artist, album, comment,
-                    ' title, track number.
-                    Dim strInfo() As String = Split(strTagNames(IFileNames), " | ")
 
                     ' Append is False, so each file starts with an empty Tag.txt and does not
                     ' inherit the previous file's tags.
@@ -238,6 +250,25 @@ Public Class ProgressTag
                         Loop
                         TagFile.Close()
                     End If
+
+                    ' Fields: artist, album, date, genre, comment, title, track number, track artist
+                    Dim strInfo() As String
+                    If glbTagFromFile = True Then
+                        'Other formats: tags, cover and chapters are read with MediaInfo
+                        Dim sPerformer As String = "", sAlbum As String = "", sComment As String = "", sGenre As String = "", sDate As String = ""
+                        Dim sTitle As String = "", sTrack As String = "", sTrackTotal As String = "", sDisc As String = "", sDiscTotal As String = ""
+                        Dim sAlbumPerformer As String = ""
+                        Dim bCover As Boolean
+                        AudioToolBox.ReadTags(Trim(strTagNames(IFileNames)), sPerformer, sAlbum, sComment, sGenre, sDate, sTitle, sTrack, sTrackTotal, sDisc, sDiscTotal, _
+                                              sAlbumPerformer, bCover, strCoverFile, strCUEFile, True, False, True)
+                        If sAlbumPerformer = "" Then sAlbumPerformer = sPerformer
+                        strInfo = New String() {sAlbumPerformer, sAlbum, sDate, sGenre, sComment, sTitle, sTrack, sPerformer}
+                    Else
+                        strInfo = Split(strTagNames(IFileNames), " | ")
+                        strCoverFile = glbNameOfCoverFile
+                        If glbNameOfCUEFile <> "" Then strCUEFile = glbNameOfCUEFile & ".oggfmt.txt"
+                    End If
+
                     If UBound(strInfo) = 0 Then
                         WriteTagFile.WriteLine("ARTIST=" & glbTagArtist)
                         WriteTagFile.WriteLine("ALBUM ARTIST=" & glbTagArtist)
@@ -245,36 +276,37 @@ Public Class ProgressTag
                         WriteTagFile.WriteLine("COMMENT=" & glbTagComment)
                         WriteTagFile.WriteLine("TITLE=" & glbTagAlbum)
                         WriteTagFile.WriteLine("TRACKNUMBER=01")
+                        WriteTagFile.WriteLine("GENRE=" & glbTagGenre)
+                        WriteTagFile.WriteLine("DATE=" & glbTagDate)
                     Else
-                        WriteTagFile.WriteLine("ARTIST=" & strInfo(0))
+                        WriteTagFile.WriteLine("ARTIST=" & strInfo(7))
                         WriteTagFile.WriteLine("ALBUM ARTIST=" & strInfo(0))
                         WriteTagFile.WriteLine("ALBUM=" & strInfo(1))
-                        WriteTagFile.WriteLine("COMMENT=" & strInfo(2))
-                        WriteTagFile.WriteLine("TITLE=" & strInfo(3))
-                        WriteTagFile.WriteLine("TRACKNUMBER=" & strInfo(4))
+                        WriteTagFile.WriteLine("DATE=" & strInfo(2))
+                        WriteTagFile.WriteLine("GENRE=" & strInfo(3))
+                        WriteTagFile.WriteLine("COMMENT=" & strInfo(4))
+                        WriteTagFile.WriteLine("TITLE=" & strInfo(5))
+                        WriteTagFile.WriteLine("TRACKNUMBER=" & strInfo(6))
                     End If
-                    WriteTagFile.WriteLine("GENRE=" & glbTagGenre)
-                    WriteTagFile.WriteLine("DATE=" & glbTagYear)
+
+                    ' Chapters as CHAPTERnn= and CHAPTERnnNAME= lines
+                    If strCUEFile <> "" AndAlso IO.File.Exists(strCUEFile) Then
+                        TagFile = New IO.StreamReader(strCUEFile, glbLatin1Encoding)
+                        StrTmp = TagFile.ReadLine
+                        Do While Not StrTmp Is Nothing
+                            If StrTmp.Trim <> "" Then WriteTagFile.WriteLine(StrTmp)
+                            StrTmp = TagFile.ReadLine
+                        Loop
+                        TagFile.Close()
+                    End If
                     WriteTagFile.Close()
 
-                Else
-                    'Cue Set
-                    AudioToolBox.DeleteFile(strAppPath & "\Tag.jpg")
-                    AudioToolBox.DeleteFile(strAppPath & "\Tag.txt")
-                    glbArgumentString = "--export-tags-to=Tag.txt --export-picture-to=Tag.jpg"
-                    ' In this mode strTagNames holds source file paths, not tag fields.
-                    glbArgumentString = glbArgumentString & " " & Chr(34) & Trim(strTagNames(IFileNames)) & Chr(34)
-                    ' Export tags to Tag.txt and picture to Tag.jpg
-
-                    DisplayText(Trim(strInputFiles(IFileNames)))
-
-                    RunInBackground("metaflac.exe", True, glbArgumentString)
-
+                    If strCoverFile <> "" AndAlso IO.File.Exists(strCoverFile) Then
+                        IO.File.Copy(strCoverFile, strAppPath & "\Tag.jpg", True)
+                    End If
                 End If
                 ' Remove all tags
-                glbArgumentString = "--remove-all" & " " & Chr(34) & Trim(strInputFiles(IFileNames)) & Chr(34)
-
-                DisplayText(Trim(strInputFiles(IFileNames)))
+                glbArgumentString = "--remove-all" & " " & Chr(34) & strTargetFile & Chr(34)
 
                 RunInBackground("metaflac.exe", True, glbArgumentString)
                 ' Restore tags
@@ -288,7 +320,7 @@ Public Class ProgressTag
                     glbArgumentString += " --import-picture-from=Tag.jpg"
                 End If
 
-                glbArgumentString = glbArgumentString & " " & Chr(34) & Trim(strInputFiles(IFileNames)) & Chr(34)
+                glbArgumentString = glbArgumentString & " " & Chr(34) & strTargetFile & Chr(34)
 
                 RunInBackground("metaflac.exe", True, glbArgumentString)
 

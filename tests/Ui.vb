@@ -1,0 +1,109 @@
+' Test helpers: one UI thread for all tests, the program's own default instances, and answers for modal dialogs.
+Imports System.Reflection
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Module Ui
+    Private uiThread As Thread
+    Private host As Control
+    Private ReadOnly ready As New ManualResetEvent(False)
+    ' Captions of the message boxes closed since the last Reset, and the answer each gets
+    Public ReadOnly Closed As New List(Of String)
+    Public Answer As DialogResult = DialogResult.OK
+
+    ' Run code on the UI thread (the thread that owns the program's forms)
+    Public Sub Run(ByVal action As Action)
+        Start()
+        Dim err As Exception = Nothing
+        host.Invoke(New Action(Sub()
+                                   Try
+                                       action()
+                                   Catch ex As Exception
+                                       err = ex
+                                   End Try
+                               End Sub))
+        If err IsNot Nothing Then Throw New Exception("On the UI thread: " & err.Message, err)
+    End Sub
+
+    Public Function Run(Of T)(ByVal f As Func(Of T)) As T
+        Dim result As T
+        Run(Sub() result = f())
+        Return result
+    End Function
+
+    Private Sub Start()
+        If uiThread IsNot Nothing Then Return
+        uiThread = New Thread(Sub()
+                                  host = New Control()
+                                  host.CreateControl()
+                                  Dim closer As New Timer With {.Interval = 100}
+                                  AddHandler closer.Tick, AddressOf CloseMessageBoxes
+                                  closer.Start()
+                                  ready.Set()
+                                  Application.Run()
+                              End Sub)
+        uiThread.SetApartmentState(ApartmentState.STA)
+        uiThread.IsBackground = True
+        uiThread.Start()
+        ready.WaitOne()
+    End Sub
+
+    ' Mono shows a message box as a form of its own: answer it as the test said
+    Private Sub CloseMessageBoxes(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If f.GetType().Name = "MessageBoxForm" Then
+                Closed.Add(f.Text & ": " & MessageText(f))
+                f.DialogResult = Answer
+            End If
+        Next
+    End Sub
+
+    Private Function MessageText(ByVal f As Form) As String
+        For Each fi In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
+            If fi.FieldType Is GetType(String) Then
+                Dim s = TryCast(fi.GetValue(f), String)
+                If s IsNot Nothing AndAlso s <> f.Text Then Return s
+            End If
+        Next
+        Return ""
+    End Function
+
+    ' Close a modal form of the given type as soon as it shows, with the given result, after running an action on it
+    Public Sub WhenShown(Of TForm As Form)(ByVal action As Action(Of TForm))
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms
+                                   If TypeOf f Is TForm AndAlso f.Visible Then
+                                       t.Stop()
+                                       action(DirectCast(f, TForm))
+                                       Return
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+    End Sub
+
+    ' The program's default instance of a form (My.Forms.X), as the program itself reaches it
+    Public Function DefaultForm(Of TForm As Form)() As TForm
+        Dim myProject = GetType(Global.AudioMuxer.AudioMuxer).Assembly.GetType("AudioMuxer.My.MyProject")
+        Dim forms = myProject.GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Return DirectCast(forms.GetType().GetProperty(GetType(TForm).Name).GetValue(forms), TForm)
+    End Function
+
+    ' Shows the main window as the program's start does (Load runs) and returns it
+    Public Function MainWindow() As Global.AudioMuxer.AudioMuxer
+        Return Run(Function()
+                       Dim m = DefaultForm(Of Global.AudioMuxer.AudioMuxer)()
+                       If Not m.Visible Then m.Show()
+                       Application.DoEvents()
+                       Return m
+                   End Function)
+    End Function
+
+    Public ReadOnly Property AppData As String
+        Get
+            Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "AudioMuxer")
+        End Get
+    End Property
+End Module

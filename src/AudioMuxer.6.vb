@@ -22,7 +22,7 @@ Partial Public Class AudioMuxer
 	Public Shared glbSuccess As Boolean
 	Public Shared glbShowProgress As Boolean
 	Public Shared glbFilesToDelete As String
-	Public Shared glbUpdateAudioTotal As Boolean
+	Public Shared glbUpdateAudioTotal As Boolean = True
 
 	Private Sub MuxFilesTogether(ByVal xOutLocation As String, ByVal xOutFile As String, ByVal xOutType As String)
 		Dim strBaseFilename As String

@@ -51,7 +51,6 @@ Partial Class StatusMessage
         Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 16.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(500, 76)
-        Me.ControlBox = False
         Me.Controls.Add(Me.TextLabel2)
         Me.Controls.Add(Me.TextLabel1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog

@@ -37,7 +37,7 @@ Public Module Ui
         uiThread = New Thread(Sub()
                                   host = New Control()
                                   host.CreateControl()
-                                  Dim closer As New Timer With {.Interval = 100}
+                                  Dim closer As New System.Windows.Forms.Timer With {.Interval = 100}
                                   AddHandler closer.Tick, AddressOf CloseMessageBoxes
                                   closer.Start()
                                   ready.Set()
@@ -71,7 +71,7 @@ Public Module Ui
 
     ' Close a modal form of the given type as soon as it shows, with the given result, after running an action on it
     Public Sub WhenShown(Of TForm As Form)(ByVal action As Action(Of TForm))
-        Dim t As New Timer With {.Interval = 100}
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms
                                    If TypeOf f Is TForm AndAlso f.Visible Then

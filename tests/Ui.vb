@@ -107,3 +107,39 @@ Public Module Ui
         End Get
     End Property
 End Module
+
+' Reaching the program's controls and handlers as a user would: a control by its field name, a private handler by name
+Public Module Reach
+    Public Function Field(Of T)(ByVal target As Object, ByVal name As String) As T
+        Dim fi = target.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.IgnoreCase)
+        If fi IsNot Nothing Then Return DirectCast(fi.GetValue(target), T)
+        Dim pi = target.GetType().GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.IgnoreCase)
+        Return DirectCast(pi.GetValue(target), T)
+    End Function
+
+    Public Function CallPrivate(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Dim t = If(TypeOf target Is Type, DirectCast(target, Type), target.GetType())
+        Dim mi = t.GetMethods(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static).
+            First(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length)
+        Try
+            Return mi.Invoke(If(TypeOf target Is Type, Nothing, target), args)
+        Catch ex As Reflection.TargetInvocationException
+            Throw ex.InnerException
+        End Try
+    End Function
+
+    ' Clicks a button or menu item of a form, through the program's own event wiring
+    Public Sub Click(ByVal form As Object, ByVal name As String)
+        Dim c = Field(Of Object)(form, name)
+        If TypeOf c Is ToolStripItem Then DirectCast(c, ToolStripItem).PerformClick() Else DirectCast(c, Button).PerformClick()
+    End Sub
+
+    ' Drops files on a control as the desktop does (DragEnter, then DragDrop when it was accepted)
+    Public Sub DropFiles(ByVal form As Object, ByVal controlName As String, ByVal ParamArray files() As String)
+        Dim data As New DataObject(DataFormats.FileDrop, files)
+        Dim e As New DragEventArgs(data, 0, 0, 0, DragDropEffects.All, DragDropEffects.None)
+        CallPrivate(form, controlName & "_DragEnter", form, e)
+        Assert.NotEqual(DragDropEffects.None, e.Effect)
+        CallPrivate(form, controlName & "_DragDrop", form, e)
+    End Sub
+End Module

@@ -133,6 +133,7 @@ Public Class AppSettingsSpecWeb
         Dim tmpPath As String
         tmpPath = glbSpecWebPath
         glbSpecWebPath = AppSettings.tmpSpecWebPath
+        glbArgumentString = ""
         SpecWebSettingsVar = New SpecWebSettings
         SpecWebSettingsVar.Owner = Me
         SpecWebSettingsVar.ShowDialog()

@@ -19,7 +19,7 @@ Public Class AudioJoin
             .FileName = ""
             .CheckFileExists = True
             .CheckPathExists = True
-            .Filter = "Compatible Audio Files (*.wav, *.flac)|*.wav;*.flac|Wav Files|*.wav|Flac Files|*.flac"
+            .Filter = "Compatible Audio Files (*.wav, *.w64, *.flac)|*.wav;*.w64;*.flac|Wav Files|*.wav;*.w64|Flac Files|*.flac"
             .Multiselect = True
             .RestoreDirectory = False
             If bFirstTimeSelectLoaded Then
@@ -34,8 +34,8 @@ Public Class AudioJoin
                 strFiles = .FileNames
                 Array.Sort(strFiles)
                 For Each strFile In strFiles
-                    'The joining reads all files as Wav or decodes all of them, so they must be of one type
-                    If ListBoxAudio.Items.Count = 0 OrElse ReturnExtension(strFile).ToLower = ReturnExtension(ListBoxAudio.Items(0)).ToLower Then
+                    'The joining reads all files as Wav/W64 or decodes all of them, so Flac files can't be mixed with the others
+                    If ListBoxAudio.Items.Count = 0 OrElse (ReturnExtension(strFile).ToLower = ".flac") = (ReturnExtension(ListBoxAudio.Items(0)).ToLower = ".flac") Then
                         ListBoxAudio.Items.Add(strFile)
                     Else
                         strErrorFiles = strErrorFiles & vbCrLf & strFile

@@ -126,8 +126,8 @@ Partial Public Class AudioMuxer
                             If Not ParseCueSheet(xInCUEFile) Then xSuccess = False
                         Else
                             xSelectedTracks = Split(AudioList.Nodes.Item(X).Nodes(1).Text, " | ")
-                            xSelectedTrackTagID = xSelectedTracks(1)
                             For I = 1 To AudioList.Nodes.Item(X).Nodes(1).Nodes.Count
+                                xSelectedTrackTagID = xSelectedTracks(1)
                                 xSelectedTrack = Split(AudioList.Nodes.Item(X).Nodes(1).Nodes.Item(I - 1).Text, " | ")
 
                                 If UBound(xSelectedTrack) >= 3 Then

@@ -62,6 +62,7 @@ Partial Public Class AudioMuxer
             s.WriteLine("glbSplitFiles=" & xSplitFiles)
             s.WriteLine("glbSplitFilesMethod=" & xSplitFilesMethod)
             s.WriteLine("glbThumbnails=" & xThumbNails)
+            s.WriteLine("glbSurcodeEncoderProgress=" & xSurcodeEncoderProgress)
             'New parameters
             s.WriteLine("glbDTSHDPriority=" & xDTSHDPriority)
             s.WriteLine("glbDTSDecoderPriority=" & xDTSDecoderPriority)

@@ -339,7 +339,7 @@ Partial Public Class AudioMuxer
         Else
             ' an item is selected, if Parent is nothing, Index of 
             ' selected item otherwise it's Parent index
-            tmpIntCur = If(IsNothing(AudioList.SelectedNode.Parent), AudioList.SelectedNode.Index, AudioList.SelectedNode.Parent.Index)
+            tmpIntCur = If(IsNothing(AudioList.SelectedNode.Parent), AudioList.SelectedNode.Index, If(IsNothing(AudioList.SelectedNode.Parent.Parent), AudioList.SelectedNode.Parent.Index, AudioList.SelectedNode.Parent.Parent.Index))
         End If
         AudioList.BeginUpdate()
         AudioList.ExpandAll()
@@ -359,7 +359,7 @@ Partial Public Class AudioMuxer
         Else
             ' an item is selected, if Parent is nothing, Index of 
             ' selected item otherwise it's Parent index
-            tmpIntCur = If(IsNothing(AudioList.SelectedNode.Parent), AudioList.SelectedNode.Index, AudioList.SelectedNode.Parent.Index)
+            tmpIntCur = If(IsNothing(AudioList.SelectedNode.Parent), AudioList.SelectedNode.Index, If(IsNothing(AudioList.SelectedNode.Parent.Parent), AudioList.SelectedNode.Parent.Index, AudioList.SelectedNode.Parent.Parent.Index))
         End If
         AudioList.BeginUpdate()
         AudioList.CollapseAll()

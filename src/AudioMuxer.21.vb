@@ -112,6 +112,8 @@ Partial Public Class AudioMuxer
     End Function
 
     Public Sub ClearAudioListTasks()
+        'Mono keeps a selected sub node as SelectedNode after Nodes.Clear
+        AudioList.SelectedNode = Nothing
         AudioList.Nodes.Clear()
         AudioListFormat = ""
         glbDVDCompatible = False
@@ -221,7 +223,8 @@ Partial Public Class AudioMuxer
     End Sub
 
     Private Sub AudioList_AfterCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles AudioList.AfterCollapse
-        AudioList.SelectedNode = e.Node
+        'Collapse All may collapse a node after its parent: selecting it then would open the parent again
+        If e.Node.Parent Is Nothing OrElse e.Node.Parent.IsExpanded Then AudioList.SelectedNode = e.Node
     End Sub
 
     Private Sub AudioList_AfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles AudioList.AfterExpand

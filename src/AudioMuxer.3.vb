@@ -329,7 +329,7 @@ Partial Public Class AudioMuxer
 
                     dImageSizeKB = CDbl(FileHandle.Length / 1024)
 
-                    image = New Bitmap(tgtThumb(0))
+                    image = New Bitmap(tgtThumb(0).Replace("\"c, Path.DirectorySeparatorChar))
 
                     glbImgDimensions = "(Size Original" & " - W: " & Trim(Str(image.Width)) _
                                         & " x H: " & Trim(Str(image.Height)) _
@@ -452,7 +452,7 @@ Partial Public Class AudioMuxer
 
             Try
                 'save resized image as Bmp image
-                bMapOut.Save(strFilename, ImageFormat.Bmp)
+                bMapOut.Save(strFilename.Replace("\"c, Path.DirectorySeparatorChar), ImageFormat.Bmp)
 
             Catch ex As Exception
 
@@ -679,7 +679,7 @@ Partial Public Class AudioMuxer
 
         Try
             'save image as Bmp image
-            target.Save(strFilename, ImageFormat.Bmp)
+            target.Save(strFilename.Replace("\"c, Path.DirectorySeparatorChar), ImageFormat.Bmp)
 
         Catch ex As Exception
 

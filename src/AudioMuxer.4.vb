@@ -215,7 +215,7 @@ Partial Public Class AudioMuxer
             If File.Exists(avImageParts(0)) Then
                 Try
                     If glbNameOfImageFile = avImageParts(0) And Not xForceGeneration AndAlso File.Exists(glbAppDataPath & "\Encoding\TmpThumbBack.bmp") Then
-                        oSavedBackImage = New Bitmap(glbAppDataPath & "\Encoding\TmpThumbBack.bmp")
+                        oSavedBackImage = New Bitmap((glbAppDataPath & "\Encoding\TmpThumbBack.bmp").Replace("\"c, Path.DirectorySeparatorChar))
                         If oSavedBackImage.Width = i_SrcWidth And oSavedBackImage.Height = i_SrcHeight Then
                             oBackImage.DrawImage(oSavedBackImage, New Point(0, 0))
                             bHDBackImageAvailable = True
@@ -241,7 +241,7 @@ Partial Public Class AudioMuxer
         End If
         Try
             If Not bHDBackImageAvailable And xUpdateImageFilename Then
-                oTextImage.Save(glbAppDataPath & "\Encoding\TmpThumbBack.bmp", System.Drawing.Imaging.ImageFormat.Bmp)
+                oTextImage.Save((glbAppDataPath & "\Encoding\TmpThumbBack.bmp").Replace("\"c, Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Bmp)
                 glbNameOfImageFile = avImageParts(0)
             End If
         Catch ex As Exception
@@ -379,7 +379,7 @@ Partial Public Class AudioMuxer
                 End If
             Else
                 Try
-                    oTextImage.Save(strFilename, System.Drawing.Imaging.ImageFormat.Bmp)
+                    oTextImage.Save(strFilename.Replace("\"c, Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Bmp)
                 Catch ex As Exception
                 End Try
                 If xForDVD Then
@@ -418,7 +418,7 @@ Partial Public Class AudioMuxer
             End If
         Else
             Try
-                oTextImage.Save(strFilename, System.Drawing.Imaging.ImageFormat.Bmp)
+                oTextImage.Save(strFilename.Replace("\"c, Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Bmp)
             Catch ex As Exception
             End Try
         End If

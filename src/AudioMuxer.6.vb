@@ -399,9 +399,9 @@ Partial Public Class AudioMuxer
 
 		strFilename = ReturnBaseFilename(strFilename, True) & ".jpg"
 		Dim BMP As Bitmap 'declare new bitmap called BMP
-		BMP = New Bitmap(strSrcImage)
+		BMP = New Bitmap(strSrcImage.Replace("\"c, Path.DirectorySeparatorChar))
 		Try
-			BMP.Save(strFilename, jpegCodec, mParams)
+			BMP.Save(strFilename.Replace("\"c, Path.DirectorySeparatorChar), jpegCodec, mParams)
 			BMP.Dispose()
 		Catch ex As Exception
 		End Try

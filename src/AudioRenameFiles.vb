@@ -263,7 +263,7 @@ Public Class AudioRenameFiles
 
       End If
 
-      If bAbort = False Then AudioToolBox.DeleteFile(CStr(ListBoxRenameFiles.Items(i)))
+      If bAbort = False And String.Compare(Path.GetFullPath(CStr(ListBoxRenameFiles.Items(i))), Path.GetFullPath(AudioMuxer.AudioList.Nodes(iFromIdx + i).Text), True) <> 0 Then AudioToolBox.DeleteFile(CStr(ListBoxRenameFiles.Items(i)))
 
       i = i + 1
     End While

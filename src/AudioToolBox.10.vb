@@ -118,7 +118,7 @@ Partial Public Class AudioToolBox
     End Sub
 
     ' Add a node per file: Text = file, Nodes(0) = info of its (first) audio stream
-    ' Info: codec[ (+core)][ (NNbits)] | NNNNNHz | bitrate | NCh[ (channel positions)][ | ID: n]
+    ' Info: codec[ (+core)][ (NNbits)] | NNNNNHz | bitrate | NCh[ (channel positions)][ | ID n]
     Private Sub AddAudioFiles(ByVal files() As String, ByVal strArg As String)
         Dim strInfo As String
         Dim strFields() As String
@@ -136,7 +136,7 @@ Partial Public Class AudioToolBox
             Else
                 strCodec = strFields(0)
                 If strCodec = "PCM" Then
-                    strCodec = "PCM-" & strFields(2)
+                    If strFields(2) <> "" Then strCodec = "PCM-" & strFields(2)
                     If strFields(9).ToLower <> "wave" Then
                         strCodec = strFields(9) & " - " & strCodec
                     End If
@@ -155,8 +155,9 @@ Partial Public Class AudioToolBox
                 If strFields(7) <> "" Then
                     strCodec = strCodec & " (" & strFields(7) & ")"
                 End If
-                If strFields(8) <> "" Then
-                    strCodec = strCodec & " | ID: " & strFields(8)
+                ' Stream number of a track in a MKV/MKA or MPG (ExtractAudioID)
+                If strFields(9) = "Matroska" Or strFields(9) = "MPEG-PS" Then
+                    strCodec = strCodec & " | ID " & strFields(8)
                 End If
 
                 AudioNode = TreeViewAudio.Nodes.Add(strFile)

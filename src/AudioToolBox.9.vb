@@ -441,7 +441,7 @@ Partial Public Class AudioToolBox
             Dim extension As String = TreeViewAudio.Nodes(Indexsource - 1).Text.ToLower
             Dim MediaInfoString As String = TreeViewAudio.Nodes(Indexsource - 1).Nodes(0).Text
             If (extension.EndsWith(".flac") Or extension.EndsWith(".wav") Or extension.EndsWith(".w64")) AndAlso (MediaInfoString.Contains("(2/0/0)") And (MediaInfoString.Contains("PCM") Or MediaInfoString.Contains("FLAC"))) Then
-                If Indexsource <> 1 Then
+                If AudioMuxer.glbArgumentString <> "" Then
                     AudioMuxer.glbArgumentString += " | "
                 End If
                 AudioMuxer.glbArgumentString += TreeViewAudio.Nodes(Indexsource - 1).Text

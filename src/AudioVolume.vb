@@ -8,6 +8,7 @@ Public Class AudioVolume
     Private ChannelMask As Long = 0
     Private strChannelMaskLong As String = ""
     Private bChannelMaskFound As Boolean = False
+    Private bCellFormatting As Boolean = False 'Mono raises CellValueChanged again when a handler sets its cell
 
     Private Sub ShowMainForm()
         If glbWindowMinimized Then
@@ -39,7 +40,8 @@ Public Class AudioVolume
     End Sub
 
     Private Sub DataGridViewInput_CellValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridViewInput.CellValueChanged
-        If e.RowIndex >= 0 Then
+        If e.RowIndex >= 0 And Not bCellFormatting Then
+            bCellFormatting = True
             Try
                 If Not DataGridViewInput.Rows(e.RowIndex).Cells(e.ColumnIndex).Value Is Nothing Then
                     If DataGridViewInput.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString.Trim <> "" Then
@@ -54,6 +56,7 @@ Public Class AudioVolume
             Catch ex As Exception
 
             End Try
+            bCellFormatting = False
         End If
 
     End Sub
@@ -79,7 +82,8 @@ Public Class AudioVolume
     End Sub
 
     Private Sub DataGridViewNormalise_CellValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridViewNormalise.CellValueChanged
-        If e.RowIndex >= 0 Then
+        If e.RowIndex >= 0 And Not bCellFormatting Then
+            bCellFormatting = True
             Try
                 If Not DataGridViewNormalise.Rows(e.RowIndex).Cells(e.ColumnIndex).Value Is Nothing Then
                     If DataGridViewNormalise.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString.Trim <> "" Then
@@ -96,6 +100,7 @@ Public Class AudioVolume
             Catch ex As Exception
 
             End Try
+            bCellFormatting = False
 
         End If
     End Sub

@@ -44,11 +44,12 @@ Public Class DialogConvertText
                         Dim theWriteException As Exception
                         boolDone = True
                         strOutputString = TextBoxReport.Text.ToString
-                        strOutputString = strOutputString.Replace(ControlChars.Lf, ControlChars.CrLf)
+                        strOutputString = strOutputString.Replace(ControlChars.CrLf, ControlChars.Lf).Replace(ControlChars.Lf, ControlChars.CrLf)
                         Try
                             My.Computer.FileSystem.WriteAllText(.FileName, strOutputString, False, glbLatin1Encoding)
                         Catch ex As Exception
                             theWriteException = ex
+                            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Message")
                         End Try
                     Else
                         MsgBox("""" & .FileName & """ appears not to be writable." & ControlChars.CrLf _

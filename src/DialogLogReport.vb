@@ -25,7 +25,7 @@ Public Class DialogLogReport
                     If AudioToolBox.FileAccessible(.FileName) Then
                         boolDone = True
                         Try
-                            My.Computer.FileSystem.WriteAllText(.FileName, TextBoxReport.Text.Replace(ControlChars.Lf, ControlChars.CrLf), False, glbLatin1Encoding)
+                            My.Computer.FileSystem.WriteAllText(.FileName, TextBoxReport.Text.Replace(ControlChars.CrLf, ControlChars.Lf).Replace(ControlChars.Lf, ControlChars.CrLf), False, glbLatin1Encoding)
                         Catch ex As Exception
                             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Message")
                         End Try

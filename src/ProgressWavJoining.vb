@@ -162,6 +162,8 @@ Public Class ProgressWavJoining
         Dim iEndSize As Long
         Dim previousProgress As Integer
         Dim StartData As Long
+        Dim StartHeader64 As Long
+        Dim LenHeader64 As Long
         Dim bDSDReplace As Boolean
         Dim BitsPerSample As Int32 = 0
         Dim ChannelNum As Int32 = 0
@@ -173,7 +175,12 @@ Public Class ProgressWavJoining
         Try
             DebugPrint("Joining --> Start joining file """ & xSourceFile & """")
             Dim SourceReader As New BinaryReader(New StreamReader(xSourceFile).BaseStream)
-            iStartOfData = StartOfData(SourceReader, iFileSize, StartHeader, LenHeader, StartData, ChannelNum, TotalSamples16, TotalSamples32, BitsPerSample, bDSDReplace)
+            If xSourceFile.ToLower.EndsWith(".w64") Then
+                'never the first file here (that one is decoded): keep the header position of the first file
+                iStartOfData = StartOfData64(SourceReader, iFileSize, StartHeader64, LenHeader64, StartData, ChannelNum, TotalSamples16, TotalSamples32, BitsPerSample, bDSDReplace)
+            Else
+                iStartOfData = StartOfData(SourceReader, iFileSize, StartHeader, LenHeader, StartData, ChannelNum, TotalSamples16, TotalSamples32, BitsPerSample, bDSDReplace)
+            End If
             iEndSize = iStartOfData + iFileSize
             jChunks = Int(iEndSize / BUFMAX)
             iRestOfBytes = iEndSize - jChunks * BUFMAX

@@ -348,12 +348,12 @@ Partial Public Class SpecWebSettings
             'Make sure the parameters changed afterwards will be used 
             SaveChangesIfNeeded()
 
-            Dim sCurrFilename As String
+            Dim sCurrFilename As String = ""
             Dim tmp As Boolean
             'Determine which is the base TrueHD file 
             If AudioList.SelectedNode.Parent IsNot Nothing Then
                 sCurrFilename = AudioList.SelectedNode.Text
-            Else
+            ElseIf AudioList.SelectedNode.Nodes.Count > 0 Then
                 sCurrFilename = AudioList.Nodes(AudioList.SelectedNode.Index).Nodes(0).Text
             End If 'END OF Node is a true HD file
 

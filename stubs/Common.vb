@@ -31,9 +31,21 @@ Module Common
 #End Region
 
 #Region "Running the Debian programs"
+    ' The Debian program of that name from PATH, never a stand-in of the same name in the working or own folder
+    ' (Mono looks in the working folder first).
+    Public Function Which(ByVal strName As String) As String
+        For Each strDir As String In (If(Environment.GetEnvironmentVariable("PATH"), "") & ":/usr/bin:/bin").Split(":"c)
+            If strDir.StartsWith("/") AndAlso File.Exists(Path.Combine(strDir, strName)) Then
+                Dim strFull As String = Path.GetFullPath(strDir).TrimEnd("/"c)
+                If strFull <> ToolFolder.TrimEnd("/"c) And strFull <> Environment.CurrentDirectory.TrimEnd("/"c) Then Return Path.Combine(strDir, strName)
+            End If
+        Next
+        Return "/usr/bin/" & strName
+    End Function
+
     ' Output and exit code of the program are passed on as they are (the child writes to our stdout/stderr).
     Public Function RunInherit(ByVal strExe As String, ByVal args As IEnumerable(Of String)) As Integer
-        Using p As Process = Process.Start(New ProcessStartInfo(strExe, JoinArgs(args)) With {.UseShellExecute = False})
+        Using p As Process = Process.Start(New ProcessStartInfo(Which(strExe), JoinArgs(args)) With {.UseShellExecute = False})
             p.WaitForExit()
             Return p.ExitCode
         End Using
@@ -41,7 +53,7 @@ Module Common
 
     ' Each output line goes to its handler; a stream without handler is passed on as it is.
     Public Function RunCapture(ByVal strExe As String, ByVal args As IEnumerable(Of String), ByVal onOut As Action(Of String), ByVal onErr As Action(Of String)) As Integer
-        Dim psi As New ProcessStartInfo(strExe, JoinArgs(args)) With {.UseShellExecute = False,
+        Dim psi As New ProcessStartInfo(Which(strExe), JoinArgs(args)) With {.UseShellExecute = False,
             .RedirectStandardOutput = onOut IsNot Nothing, .RedirectStandardError = onErr IsNot Nothing}
         Using p As New Process With {.StartInfo = psi}
             If onOut IsNot Nothing Then AddHandler p.OutputDataReceived, Sub(s, e) If e.Data IsNot Nothing Then onOut(e.Data)
@@ -80,6 +92,7 @@ Module Common
 #End Region
 
 #Region "ffprobe"
+    ' Streams: the tracks in file order (no data or attachment streams), each with ffmpeg's "index".
     Public Class MediaProbe
         Public Format As New Dictionary(Of String, String)
         Public Streams As New List(Of Dictionary(Of String, String))
@@ -111,12 +124,18 @@ Module Common
     Public Function Probe(ByVal strFile As String) As MediaProbe
         Dim result As New MediaProbe
         Dim current As Dictionary(Of String, String) = Nothing
+        Dim bProgram As Boolean = False
         Dim rc As Integer = RunCapture("ffprobe", {"-v", "error", "-show_entries",
             "format=format_name,duration,bit_rate:stream=index,codec_type,codec_name,profile,channels,channel_layout,sample_rate," &
             "bits_per_raw_sample,bits_per_sample,sample_fmt,bit_rate,width,height,r_frame_rate,display_aspect_ratio:stream_tags=language",
             strFile},
             Sub(strLine)
-                If strLine = "[STREAM]" Then
+                If strLine = "[PROGRAM]" Or strLine = "[/PROGRAM]" Then
+                    bProgram = strLine = "[PROGRAM]"
+                    current = Nothing
+                ElseIf bProgram Then
+                    ' the streams of a program come again at the top level
+                ElseIf strLine = "[STREAM]" Then
                     current = New Dictionary(Of String, String)
                     result.Streams.Add(current)
                 ElseIf strLine = "[FORMAT]" Then
@@ -126,6 +145,7 @@ Module Common
                 End If
             End Sub, Sub(strLine)
                      End Sub)
+        result.Streams.RemoveAll(Function(st) Value(st, "codec_type") = "data" Or Value(st, "codec_type") = "attachment")
         If rc <> 0 Or result.Streams.Count = 0 Then Return Nothing
         Return result
     End Function
@@ -195,7 +215,7 @@ Module Common
         Using fs As New FileStream(strOut, FileMode.Create, FileAccess.Write), w As New BinaryWriter(fs)
             Dim fmt As New MemoryStream
             Using f As New BinaryWriter(fmt)
-                f.Write(CShort(If(bExtensible, &HFFFE, 1)))
+                f.Write(CUShort(If(bExtensible, &HFFFE, 1)))
                 f.Write(CShort(iChannels))
                 f.Write(iRate)
                 f.Write(iRate * iBlock)

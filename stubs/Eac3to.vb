@@ -1,6 +1,8 @@
 ' Stands in for eac3to.exe / eac3to (Eac3to folder), with ffmpeg and ffprobe doing the work:
 '   eac3to "source"                       analysis: the stream list (MKV/M2TS/VOB: "N: codec, ..." lines) -> stdout, log.txt
-'   eac3to "source" [N:]"target" [N: "target2"] [options]
+'   eac3to "folder|x.mpls" [N)]           Blu-ray/DVD titles ("N) ..." lines), or the tracks of title N (see the region below)
+'   eac3to "a.VOB+b.VOB" ...              files joined
+'   eac3to "source" [N)] [N:]"target" [N: "target2"] [options]
 '       target by extension: .wav .w64 .pcm/.raw (decoded PCM), .wavs (one mono WAV per channel, "Writing WAVs..." and
 '       "Creating file "..."" lines), .flac, .ac3, .eac3, .dts, .m4a/.aac, or the stream copied as it is (.ac3 .dts
 '       .dtshd .thd .mlp .flac .m2v .h264 ...) when the target has the source's format and nothing is to be changed;
@@ -8,7 +10,8 @@
 '       -downStereo, -downDpl, -core (DTS core), -simple (plain WAV header), -NNN (AC3/DTS kbps), -libav/-arcsoft/-dcadec
 '       (all decode with ffmpeg), -r8brain, -0,1,4,5,2,3 (ignored: ffmpeg already gives the channels in WAV order).
 '   Every run writes log.txt beside the stand-in (the console text without progress lines, Windows line ends, Latin-1),
-'   and a conversion also "<target> - Log.txt" beside the target; success ends with "eac3to processing took ..." and "Done.".
+'   and a conversion also "<target> - Log.txt" beside the target; a conversion that worked ends with
+'   "eac3to processing took N seconds." and "Done." (an analysis ends with its last stream line, as the list parsers expect).
 Module Eac3toStandIn
 
     Private ReadOnly lstLog As New List(Of String)
@@ -62,18 +65,17 @@ Module Eac3toStandIn
             rc = 1
         Else
             Dim strSource As String = FixPath(lstItems(0))
-            If Directory.Exists(strSource) Then
+            If Directory.Exists(strSource) Or strSource.ToLowerInvariant().EndsWith(".mpls") Then
                 rc = DiscFolder(strSource, strTitle, lstTargets, lstOptions)
             Else
                 rc = SourceFile(strSource, lstTargets, lstOptions)
             End If
         End If
 
-        If rc = 0 Then
-            If lstTargets.Count > 0 Then
-                Dim iSeconds As Integer = CInt(Math.Max(1, Math.Round(watch.Elapsed.TotalSeconds)))
-                Say("eac3to processing took " & iSeconds & If(iSeconds = 1, " second.", " seconds."))
-            End If
+        If rc = 0 And lstTargets.Count > 0 Then
+            Dim iSeconds As Integer = CInt(Math.Max(1, Math.Round(watch.Elapsed.TotalSeconds)))
+            Say("eac3to processing took " & If(iSeconds >= 60, iSeconds \ 60 & If(iSeconds < 120, " minute, ", " minutes, "), "") &
+                iSeconds Mod 60 & If(iSeconds Mod 60 = 1, " second.", " seconds."))
             Say("Done.")
         End If
 
@@ -91,7 +93,12 @@ Module Eac3toStandIn
     End Function
 
 #Region "Analysis"
-    Private Function SourceFile(ByVal strSource As String, ByVal lstTargets As List(Of KeyValuePair(Of Integer, String)), ByVal lstOptions As List(Of String)) As Integer
+    ' A file, files joined with "+" (VOBs of a title), or a disc title; lstChapters: the chapter marks of a title, as track 1.
+    Private Function SourceFile(ByVal strSource As String, ByVal lstTargets As List(Of KeyValuePair(Of Integer, String)), ByVal lstOptions As List(Of String),
+                                Optional ByVal lstChapters As List(Of Double) = Nothing) As Integer
+        If Not File.Exists(strSource) And strSource.Contains("+") AndAlso strSource.Split("+"c).All(Function(f) File.Exists(f)) Then
+            strSource = JoinedSource(strSource.Split("+"c).ToList())
+        End If
         If Not File.Exists(strSource) And Not strSource.StartsWith("concat:") Then
             SayError("Source file """ & strSource & """ not found.")
             Return 1
@@ -101,13 +108,22 @@ Module Eac3toStandIn
             SayError("The format of the source file could not be detected.")
             Return 1
         End If
-        ListStreams(info, Path.GetExtension(strSource).ToLowerInvariant())
+        Dim iOffset As Integer = If(lstChapters IsNot Nothing AndAlso lstChapters.Count > 0, 1, 0)
+        ListStreams(info, Path.GetExtension(strSource).ToLowerInvariant(), If(iOffset = 1, lstChapters.Count, 0))
         If lstTargets.Count = 0 Then
             ShowProgress("analyze", 100)
             Return 0
         End If
         For Each target As KeyValuePair(Of Integer, String) In lstTargets
-            Dim rc As Integer = Convert(strSource, info, target.Key, target.Value, lstOptions)
+            Dim rc As Integer
+            If iOffset = 1 And target.Key = 1 Then
+                Say("Track 1 is used for destination file """ & target.Value & """.")
+                Say("Writing chapters...")
+                File.WriteAllText(FixPath(target.Value), String.Concat(lstChapters.Select(Function(d, i) "CHAPTER" & (i + 1).ToString("00") & "=" & ChapterTime(d) & vbCrLf &
+                                                                                                  "CHAPTER" & (i + 1).ToString("00") & "NAME=Chapter " & (i + 1).ToString("00") & vbCrLf)), Latin1)
+            Else
+                rc = Convert(strSource, info, If(target.Key > 0, target.Key - iOffset, 0), target.Value, lstOptions)
+            End If
             If rc <> 0 Then Return rc
         Next
         Return 0
@@ -115,7 +131,7 @@ Module Eac3toStandIn
 
     ' The container line and, for containers with several tracks, one "N: ..." line per track (N = track order,
     ' as mkvextract numbers them plus one).
-    Private Sub ListStreams(ByVal info As MediaProbe, ByVal strExtension As String)
+    Private Sub ListStreams(ByVal info As MediaProbe, ByVal strExtension As String, ByVal iChapters As Integer)
         Dim strFormat As String = Value(info.Format, "format_name")
         Dim strContainer As String = ""
         Select Case True
@@ -136,8 +152,9 @@ Module Eac3toStandIn
             If iCount > 0 Then strCounts &= ", " & iCount & " " & kind & If(iCount = 1, " track", " tracks")
         Next
         Say(strContainer & strCounts & ", " & HMS(info.Duration))
+        If iChapters > 0 Then Say("1: Chapters, " & iChapters & " chapters")
         For i As Integer = 0 To info.Streams.Count - 1
-            Say((i + 1) & ": " & StreamText(info.Streams(i), 0))
+            Say((i + 1 + If(iChapters > 0, 1, 0)) & ": " & StreamText(info.Streams(i), 0))
             If Value(info.Streams(i), "profile") = "DTS-HD MA" Or Value(info.Streams(i), "profile") = "DTS-HD HRA" Then Say("   " & CoreText(info.Streams(i)))
         Next
     End Sub
@@ -291,6 +308,7 @@ Module Eac3toStandIn
             If bCore And strCodec = "truehd" Then lstArgs.AddRange({"-bsf:a", "truehd_core"})
             lstArgs.AddRange({"-f", CopyFormats(strExtension)(1), strTarget})
             Say("Extracting " & CodecText(stream) & If(bCore, " core", "") & "...")
+            Say("Creating file """ & strTargetAsGiven & """...")
             Return RunFfmpeg(lstArgs, info.Duration)
         End If
 
@@ -315,6 +333,7 @@ Module Eac3toStandIn
         Select Case strExtension
             Case ".wav", ".w64", ".pcm", ".raw"
                 Say("Writing " & strExtension.Substring(1).ToUpperInvariant() & "...")
+                Say("Creating file """ & strTargetAsGiven & """...")
                 Dim lstArgs As New List(Of String)(lstCommon)
                 lstArgs.AddRange({"-c:a", "pcm_" & strPcm, "-f", strPcm, strTarget & ".stand-in.raw"})
                 Dim rc As Integer = RunFfmpeg(lstArgs, info.Duration)
@@ -354,6 +373,7 @@ Module Eac3toStandIn
 
             Case ".flac"
                 Say("Encoding FLAC with libFlac...")
+                Say("Creating file """ & strTargetAsGiven & """...")
                 Dim lstArgs As New List(Of String)(lstCommon)
                 lstArgs.AddRange({"-c:a", "flac", "-compression_level", "8", "-sample_fmt", If(iBits = 16, "s16", "s32")})
                 If iBits = 24 Then lstArgs.AddRange({"-bits_per_raw_sample", "24"})
@@ -365,6 +385,7 @@ Module Eac3toStandIn
                 If iKbps = 0 Then iKbps = If(strExtension = ".dts", 1536, If(LayoutChannels(strLayout).Length > 2, 640, 256))
                 If strExtension = ".dts" Then iKbps = If(iKbps <= 768, 768, 1536)
                 Say("Encoding " & strExtension.Substring(1).ToUpperInvariant() & " " & iKbps & "kbps with ffmpeg...")
+                Say("Creating file """ & strTargetAsGiven & """...")
                 Dim lstArgs As New List(Of String)(lstCommon)
                 lstArgs.AddRange({"-c:a", strEncoder, "-b:a", iKbps & "k", "-strict", "-2"})
                 lstArgs.AddRange({"-f", CopyFormats(strExtension)(1), strTarget})
@@ -389,18 +410,27 @@ Module Eac3toStandIn
 #End Region
 
 #Region "Blu-ray and DVD folders"
-    ' A Blu-ray (BDMV\STREAM\*.m2ts) or DVD (VIDEO_TS\VTS_nn_*.VOB) folder: without a title the titles are listed
-    ' ("1) 00001.m2ts, 0:01:00"), with "N)" the tracks of that title are listed or converted as for a file.
+    Private Class DiscTitle
+        Public Name As String
+        Public Source As String
+        Public Chapters As New List(Of Double)
+    End Class
+
+    ' A Blu-ray folder (BDMV\PLAYLIST\*.mpls, else BDMV\STREAM\*.m2ts), a playlist (.mpls) or a DVD folder
+    ' (VIDEO_TS\VTS_nn_*.VOB): without a title the titles are listed ("1) 00000.mpls, 00000.m2ts, 0:01:00" and "   - ..."
+    ' lines), with "N)" the tracks of that title are listed or converted as for a file; a Blu-ray title with chapter
+    ' marks has them as track 1 ("1: Chapters, N chapters"), written as an OGG style chapter file.
     Private Function DiscFolder(ByVal strFolder As String, ByVal strTitle As String, ByVal lstTargets As List(Of KeyValuePair(Of Integer, String)), ByVal lstOptions As List(Of String)) As Integer
-        Dim lstTitles As List(Of String) = DiscTitles(strFolder)
+        Dim lstTitles As List(Of DiscTitle) = DiscTitles(strFolder)
         If lstTitles.Count = 0 Then
-            SayError("The folder """ & strFolder & """ holds no Blu-ray or DVD titles.")
+            SayError("""" & strFolder & """ holds no Blu-ray or DVD titles.")
             Return 1
         End If
         If strTitle = "" And lstTargets.Count = 0 Then
             For i As Integer = 0 To lstTitles.Count - 1
-                Dim info As MediaProbe = Probe(DiscSource(lstTitles(i)))
-                Say((i + 1) & ") " & DiscName(lstTitles(i)) & ", " & HMS(If(info Is Nothing, 0, info.Duration)))
+                Dim info As MediaProbe = Probe(lstTitles(i).Source)
+                Say((i + 1) & ") " & lstTitles(i).Name & ", " & HMS(If(info Is Nothing, 0, info.Duration)))
+                If lstTitles(i).Chapters.Count > 0 Then Say("   - Chapters, " & lstTitles(i).Chapters.Count & " chapters")
                 If info IsNot Nothing Then
                     For Each stream As Dictionary(Of String, String) In info.Streams
                         Say("   - " & StreamText(stream, 0))
@@ -413,39 +443,88 @@ Module Eac3toStandIn
         End If
         Dim iTitle As Integer = If(strTitle = "", 1, CInt(Val(strTitle)))
         If iTitle < 1 Or iTitle > lstTitles.Count Then
-            SayError("The folder has no title " & strTitle & ".")
+            SayError("There is no title " & strTitle & ".")
             Return 1
         End If
-        Dim strSource As String = DiscSource(lstTitles(iTitle - 1))
-        Return SourceFile(strSource, lstTargets, lstOptions)
+        Return SourceFile(lstTitles(iTitle - 1).Source, lstTargets, lstOptions, lstTitles(iTitle - 1).Chapters)
     End Function
 
-    ' Blu-ray: one title per .m2ts; DVD: one title per VTS (its VOBs after VTS_nn_0.VOB joined).
-    Private Function DiscTitles(ByVal strFolder As String) As List(Of String)
-        Dim lstTitles As New List(Of String)
-        For Each strDir As String In {strFolder, Path.Combine(strFolder, "BDMV"), Path.Combine(strFolder, "STREAM"), Path.Combine(strFolder, "BDMV", "STREAM")}
-            If Path.GetFileName(strDir).ToUpperInvariant() = "STREAM" And Directory.Exists(strDir) Then
-                lstTitles.AddRange(Directory.GetFiles(strDir).Where(Function(f) f.ToLowerInvariant().EndsWith(".m2ts")).OrderBy(Function(f) f))
+    Private Function DiscTitles(ByVal strSource As String) As List(Of DiscTitle)
+        Dim lstTitles As New List(Of DiscTitle)
+        If strSource.ToLowerInvariant().EndsWith(".mpls") Then
+            Dim title As DiscTitle = PlaylistTitle(strSource)
+            If title IsNot Nothing Then lstTitles.Add(title)
+            Return lstTitles
+        End If
+        For Each strBDMV As String In {Path.Combine(strSource, "BDMV"), strSource}
+            If Directory.Exists(Path.Combine(strBDMV, "PLAYLIST")) Then
+                For Each strPlaylist As String In Directory.GetFiles(Path.Combine(strBDMV, "PLAYLIST")).Where(Function(f) f.ToLowerInvariant().EndsWith(".mpls")).OrderBy(Function(f) f)
+                    Dim title As DiscTitle = PlaylistTitle(strPlaylist)
+                    If title IsNot Nothing Then lstTitles.Add(title)
+                Next
             End If
+            If lstTitles.Count = 0 And Directory.Exists(Path.Combine(strBDMV, "STREAM")) Then
+                For Each strClip As String In Directory.GetFiles(Path.Combine(strBDMV, "STREAM")).Where(Function(f) f.ToLowerInvariant().EndsWith(".m2ts")).OrderBy(Function(f) f)
+                    lstTitles.Add(New DiscTitle With {.Name = Path.GetFileName(strClip), .Source = strClip})
+                Next
+            End If
+            If lstTitles.Count > 0 Then Return lstTitles
         Next
-        For Each strDir As String In {strFolder, Path.Combine(strFolder, "VIDEO_TS")}
+        For Each strDir As String In {strSource, Path.Combine(strSource, "VIDEO_TS")}
             If Directory.Exists(strDir) Then
                 Dim vobs = Directory.GetFiles(strDir).Where(Function(f) Regex.IsMatch(Path.GetFileName(f), "^VTS_\d\d_[1-9]\.VOB$", RegexOptions.IgnoreCase)).OrderBy(Function(f) f)
                 For Each vts In vobs.GroupBy(Function(f) Path.GetFileName(f).Substring(0, 6).ToUpperInvariant())
-                    lstTitles.Add(String.Join("|", vts))
+                    lstTitles.Add(New DiscTitle With {.Name = String.Join("+", vts.Select(Function(f) Path.GetFileName(f))), .Source = JoinedSource(vts.ToList())})
                 Next
+                If lstTitles.Count > 0 Then Return lstTitles
             End If
         Next
-        Return lstTitles.Distinct().ToList()
+        Return lstTitles
     End Function
 
-    Private Function DiscSource(ByVal strTitle As String) As String
-        If strTitle.Contains("|") Then Return "concat:" & strTitle
-        Return strTitle
+    ' The clips of a playlist (..\STREAM\<clip>.m2ts) and its chapter marks in seconds from its start.
+    Private Function PlaylistTitle(ByVal strPlaylist As String) As DiscTitle
+        Dim b() As Byte = File.ReadAllBytes(strPlaylist)
+        Dim U16 As Func(Of Integer, Integer) = Function(i) (CInt(b(i)) << 8) Or b(i + 1)
+        Dim U32 As Func(Of Integer, Long) = Function(i) (CLng(U16(i)) << 16) Or U16(i + 2)
+        If b.Length < 40 OrElse Encoding.ASCII.GetString(b, 0, 4) <> "MPLS" Then Return Nothing
+        Dim strStream As String = Path.Combine(Path.GetDirectoryName(Path.GetDirectoryName(Path.GetFullPath(strPlaylist))), "STREAM")
+        Dim iList As Integer = CInt(U32(8))
+        Dim iMarks As Integer = CInt(U32(12))
+        Dim lstClips As New List(Of String)
+        Dim lstStart As New List(Of Double)
+        Dim lstIn As New List(Of Long)
+        Dim dTotal As Double = 0
+        Dim p As Integer = iList + 10
+        For i As Integer = 1 To U16(iList + 6)
+            Dim strClip As String = Path.Combine(strStream, Encoding.ASCII.GetString(b, p + 2, 5) & ".m2ts")
+            If Not File.Exists(strClip) Then strClip = Path.ChangeExtension(strClip, ".MTS")
+            lstClips.Add(strClip)
+            lstIn.Add(U32(p + 14))
+            lstStart.Add(dTotal)
+            dTotal += (U32(p + 18) - U32(p + 14)) / 45000.0
+            p += 2 + U16(p)
+        Next
+        If lstClips.Count = 0 Then Return Nothing
+        Dim title As New DiscTitle With {.Name = Path.GetFileName(strPlaylist) & ", " & String.Join("+", lstClips.Select(Function(c) Path.GetFileName(c))), .Source = JoinedSource(lstClips)}
+        For i As Integer = 0 To U16(iMarks + 4) - 1
+            Dim e As Integer = iMarks + 6 + 14 * i
+            Dim iItem As Integer = U16(e + 2)
+            If b(e + 1) = 1 And iItem < lstClips.Count Then title.Chapters.Add(lstStart(iItem) + (U32(e + 4) - lstIn(iItem)) / 45000.0)
+        Next
+        Return title
     End Function
 
-    Private Function DiscName(ByVal strTitle As String) As String
-        Return String.Join("+", strTitle.Split("|"c).Select(Function(f) Path.GetFileName(f)))
+    ' Several files of one title (VOBs, clips) read as one (ffmpeg's concat protocol).
+    Private Function JoinedSource(ByVal lstFiles As List(Of String)) As String
+        If lstFiles.Count = 1 Then Return lstFiles(0)
+        Return "concat:" & String.Join("|", lstFiles)
+    End Function
+
+    ' "hh:mm:ss.zzz"
+    Private Function ChapterTime(ByVal dSeconds As Double) As String
+        Dim ts As TimeSpan = TimeSpan.FromMilliseconds(Math.Round(dSeconds * 1000))
+        Return CInt(Math.Floor(ts.TotalHours)).ToString("00") & ":" & ts.Minutes.ToString("00") & ":" & ts.Seconds.ToString("00") & "." & ts.Milliseconds.ToString("000")
     End Function
 #End Region
 

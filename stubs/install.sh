@@ -32,6 +32,7 @@ put UserTools qaac.exe Qaac neroAacDec.exe ffdcaenc.exe SpecWeb.exe ImgBurn.exe 
 
 echo "Placeholder for 7-Zip's 7z.dll: the 7z stand-in hands its work on to Debian's 7z (p7zip-full) and ffmpeg." > "$AD/Encoding/7z.dll"
 echo "Placeholder for BlankVideo.rar: the 7z stand-in makes the blank video clip named on its command line with ffmpeg." > "$AD/Encoding/BlankVideo.rar"
+printf '[SpecWeb]\r\nCurrent=1.5\r\n' > "$AD/UserTools/VersionInfo.ini"   # SpecWeb's version file, read when SpecWeb.exe is chosen
 echo "Placeholder for MuxMan.Palette.txt: the MuxMan/BatchMux stand-in authors the DVD with dvdauthor's default palette." > "$AD/Muxing/MuxMan.Palette.txt"
 
 # ImgBurn is found through HKEY_CURRENT_USER\Software\ImgBurn, value InstallDirectory

@@ -407,7 +407,7 @@ Partial Public Class AudioMuxer
                 dlgProgressIso.Owner = Me
                 dlgProgressIso.ShowDialog()
                 dlgProgressIso.Dispose()
-                strMessage = strMessage & vbNewLine & If(glbCancel, "Writing of the audio CD cancelled.", "Audio CD written from """ & strCUEFile & """.")
+                strMessage = strMessage & vbNewLine & If(glbCancel, "Writing of the audio CD cancelled.", If(glbReturnString.Trim <> "", "Error writing the audio CD from """ & strCUEFile & """: " & glbReturnString.Trim, "Audio CD written from """ & strCUEFile & """."))
             End If
         Else
             strMessage = "Error during the " & glbMKVExportFormat & " Export of """ & strMKVFile & """ or Process Cancelled on request."

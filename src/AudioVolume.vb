@@ -532,6 +532,7 @@ Public Class AudioVolume
     Private Sub ButtonSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSaveResult.Click
         Dim bMayProceed As Boolean = False
 
+        If strTempFilename = "" Or Not System.IO.File.Exists(strTempFilename) Then Exit Sub
         If glbCheckBoxOverwrite Then
             If System.IO.File.Exists(TextBoxFilename.Text) Then
                 If MsgBox("File """ & TextBoxFilename.Text & """ already exists." & vbCrLf & "Press Yes to overwrite the file or No to keep it.", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then

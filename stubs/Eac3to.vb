@@ -175,7 +175,7 @@ Module Eac3toStandIn
                     Case "DTS Express" : Return "DTS Express"
                 End Select
                 Return "DTS"
-            Case strCodec = "pcm_bluray", strCodec = "pcm_dvd" : Return "LPCM"
+            Case strCodec = "pcm_dvd" : Return "LPCM"
             Case strCodec.StartsWith("pcm_") : Return "RAW/PCM"
             Case strCodec = "flac" : Return "FLAC"
             Case strCodec = "aac" : Return "AAC"

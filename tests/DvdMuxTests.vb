@@ -83,6 +83,7 @@ Public Class DvdMuxTests
                                    Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
                                    DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = file
                                    DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
+                                   Console.WriteLine("CHOOSE " & file & " -> still visible " & Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm") & " closed=" & String.Join("|", Closed))
                                End If
                            End Sub
         t.Start()
@@ -231,11 +232,24 @@ Public Class DvdMuxTests
     ' Rule: a DVD takes at most 99 chapter points
     <Fact>
     Public Sub MoreThan99ChaptersCancelled()
+        Dim diag As New Threading.Thread(Sub()
+                                              For k = 1 To 20
+                                                  Threading.Thread.Sleep(3000)
+                                                  Try
+                                                      Console.WriteLine("DIAG " & k & ": " & String.Join(" ; ", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.GetType().Name & "[" & f.Text & "] vis=" & f.Visible)))
+                                                  Catch ex As Exception
+                                                      Console.WriteLine("DIAG ex " & ex.Message)
+                                                  End Try
+                                              Next
+                                          End Sub) With {.IsBackground = True}
+        diag.Start()
+        Console.WriteLine("STEP cue")
         AddWithCue(3, Enumerable.Range(0, 100).Select(Function(i) i * 2))
+        Console.WriteLine("STEP dvd")
         Dvd("PAL (720x576) - 4:3", blankVideo:=True, encode:=True)
-
+        Console.WriteLine("STEP mux")
         Mux()
-
+        Console.WriteLine("STEP done")
         Assert.Contains("More than 99 Chapter Points found for DVD", Messages())
         Assert.DoesNotContain("DVD created", Messages())
         Assert.False(Directory.Exists(videoTs))

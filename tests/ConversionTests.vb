@@ -62,7 +62,7 @@ Public Class ConversionTests
         c.SelectedIndex = c.Items.IndexOf(item)
     End Sub
 
-    ' codec, channels, sample rate (and bit rate) of the first audio stream, as ffprobe reads it
+    ' The given stream fields (codec, channels, sample rate unless told) of the first audio stream, as ffprobe reads them
     Private Shared Function Probe(ByVal file As String, Optional ByVal entries As String = "codec_name,channels,sample_rate") As String
         Return Tool("ffprobe", "-v error -select_streams a:0 -show_entries stream=" & entries & " -of csv=p=0 """ & file & """").Trim()
     End Function
@@ -75,9 +75,9 @@ Public Class ConversionTests
         Return CInt(Tool("soxi", "-r """ & file & """").Trim())
     End Function
 
-    ' 5.1 WAV (extensible, with its channel mask) of the given length
-    Private Shared Function Wav51(ByVal folder As String, Optional ByVal seconds As Double = 1) As String
-        Return Tone(Path.Combine(folder, "a.wav"), seconds, 6, 48000, 16)
+    ' A 1 second 5.1 WAV (extensible, with its channel mask)
+    Private Shared Function Wav51(ByVal folder As String) As String
+        Return Tone(Path.Combine(folder, "a.wav"), 1, 6, 48000, 16)
     End Function
 
     ' Answers a file dialog as a user does: types the names into Mono's dialog and presses Open

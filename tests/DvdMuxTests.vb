@@ -18,6 +18,7 @@ Public Class DvdMuxTests
                                                    "glbSplitFiles", "glbSplitFilesMethod", "glbThumbnails"}
     Private ReadOnly saved() As Object = Options.Select(Function(o) GetType(AM).GetField(o).GetValue(Nothing)).ToArray()
     Private ReadOnly savedDirectory As Object = Run(Function() Field(Of Object)(m, "AudioDirectory"))
+    Private ReadOnly savedInitialDirectory As String = Run(Function() Field(Of FileDialog)(m, "OpenFileDialog").InitialDirectory)
 
     ' The main window is shared by all tests: empty its lists, put the options back as they were
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -32,6 +33,7 @@ Public Class DvdMuxTests
                 m.DeriveValues(AM.glbDefaultOutput, AM.glbVideoDVD, AM.glbVideoOther, AM.glbNTSCVideo, AM.glbWideScreen, AM.glbHDSize, AM.glbBlankVideoFile, AM.glbHD480WS)
                 m.UpdateMainForm(AM.glbDefaultOutput)
                 GetType(AM).GetField("AudioDirectory", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(m, savedDirectory)
+                Field(Of FileDialog)(m, "OpenFileDialog").InitialDirectory = savedInitialDirectory
                 CallPrivate(m, "UpdateTitleBar", False, True)
             End Sub)
         Answer = DialogResult.OK
@@ -62,28 +64,36 @@ Public Class DvdMuxTests
                 Dim dialog = Field(Of FolderBrowserDialog)(m, "FolderBrowserDialogDVD")
                 chooser = New System.Windows.Forms.Timer With {.Interval = 100}
                 AddHandler chooser.Tick, Sub()
-                                             Dim f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = "DialogForm")
-                                             If f Is Nothing Then Return
+                                             If Not DialogForm(dialog).Visible Then Return
                                              chooser.Stop()
                                              folderAsked = True
                                              dialog.SelectedPath = out
-                                             f.DialogResult = DialogResult.OK
+                                             DialogForm(dialog).DialogResult = DialogResult.OK
                                          End Sub
                 chooser.Start()
                 Click(m, "RunMuxer")
             End Sub)
     End Sub
 
-    ' The main window's open-file dialog (for the CUE file of CUESplit) answered with the given file
+    ' The form Mono shows for a common dialog
+    Private Shared Function DialogForm(ByVal dialog As CommonDialog) As Form
+        Return DirectCast(GetType(CommonDialog).GetField("form", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog), Form)
+    End Function
+
+    ' The main window's open-file dialog (for the CUE file of CUESplit) answered with the given file; it opens in the file's
+    ' folder (Mono's dialog would stay in the folder of an earlier test, deleted since, and refuse every answer)
     Private Shared Sub ChooseFile(ByVal dialog As FileDialog, ByVal file As String)
         Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
+        dialog.InitialDirectory = Path.GetDirectoryName(file)
+        Dim clicked = False
         AddHandler t.Tick, Sub()
-                               If Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm") Then
-                                   t.Dispose()
+                               If DialogForm(dialog).Visible Then
                                    Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
                                    DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = file
                                    DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
-                                   Console.WriteLine("CHOOSE " & file & " -> still visible " & Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm") & " closed=" & String.Join("|", Closed))
+                                   clicked = True
+                               ElseIf clicked Then
+                                   t.Dispose()
                                End If
                            End Sub
         t.Start()
@@ -232,24 +242,11 @@ Public Class DvdMuxTests
     ' Rule: a DVD takes at most 99 chapter points
     <Fact>
     Public Sub MoreThan99ChaptersCancelled()
-        Dim diag As New Threading.Thread(Sub()
-                                              For k = 1 To 20
-                                                  Threading.Thread.Sleep(3000)
-                                                  Try
-                                                      Console.WriteLine("DIAG " & k & ": " & String.Join(" ; ", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.GetType().Name & "[" & f.Text & "] vis=" & f.Visible)))
-                                                  Catch ex As Exception
-                                                      Console.WriteLine("DIAG ex " & ex.Message)
-                                                  End Try
-                                              Next
-                                          End Sub) With {.IsBackground = True}
-        diag.Start()
-        Console.WriteLine("STEP cue")
         AddWithCue(3, Enumerable.Range(0, 100).Select(Function(i) i * 2))
-        Console.WriteLine("STEP dvd")
         Dvd("PAL (720x576) - 4:3", blankVideo:=True, encode:=True)
-        Console.WriteLine("STEP mux")
+
         Mux()
-        Console.WriteLine("STEP done")
+
         Assert.Contains("More than 99 Chapter Points found for DVD", Messages())
         Assert.DoesNotContain("DVD created", Messages())
         Assert.False(Directory.Exists(videoTs))

@@ -10,6 +10,9 @@ Public Class MkvMuxTests
     Private ReadOnly startDirectory As String = Environment.CurrentDirectory
     Private ReadOnly startOutput As String = AM.glbDefaultOutput
     Private ReadOnly startBlankVideo As Boolean = AM.glbBlankVideo
+    Private ReadOnly startThumbnails As Boolean = AM.glbThumbnails
+    Private ReadOnly startExportFormat As String = AM.glbMKVExportFormat
+    Private ReadOnly startEncoders() As String = {AM.glbQaacPath, AM.glbNeroDecoderPath, AM.glbFreeDTSPath}
 
     Public Sub New()
         Closed.Clear()
@@ -31,13 +34,15 @@ Public Class MkvMuxTests
         Run(Sub()
                 m.ClearAudioListTasks()
                 Field(Of ListBox)(m, "ImageList").Items.Clear()
-                For Each b In {"CheckBoxMKVIso", "CheckBoxMKV4GB", "CheckBoxMKVShortNames", "CheckBoxMKVWriteCD", "CheckBoxMKVReTag", "CheckBoxMKVExport", "CheckBoxSplitFiles", "CheckBoxCreateThumbNail"}
+                For Each b In {"CheckBoxMKVIso", "CheckBoxMKV4GB", "CheckBoxMKVShortNames", "CheckBoxMKVWriteCD", "CheckBoxMKVReTag", "CheckBoxMKVExport", "CheckBoxSplitFiles"}
                     Field(Of CheckBox)(m, b).Checked = False
                 Next
                 Field(Of CheckBox)(m, "CheckBoxBlankVideo").Checked = startBlankVideo
-                AM.glbQaacPath = ""
-                AM.glbNeroDecoderPath = ""
-                AM.glbFreeDTSPath = ""
+                Field(Of CheckBox)(m, "CheckBoxCreateThumbNail").Checked = startThumbnails
+                Field(Of ComboBox)(m, "ComboBoxMKVExport").SelectedItem = startExportFormat
+                AM.glbQaacPath = startEncoders(0)
+                AM.glbNeroDecoderPath = startEncoders(1)
+                AM.glbFreeDTSPath = startEncoders(2)
                 Field(Of ComboBox)(m, "ComboBoxOutputFormat").SelectedItem = startOutput
                 m.UpdateMainForm(AM.glbDefaultOutput)
                 CallPrivate(m, "UpdateTitleBar", False, True)

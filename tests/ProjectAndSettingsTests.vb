@@ -305,7 +305,7 @@ Public Class ProjectAndSettingsTests
         Dim m = MainWindow()
         NoProject(m)
         Dim template = Path.Combine(NewFolder(), "mine.template.txt")
-        Dim before, after As String()
+        Dim before As String() = Nothing, after As String() = Nothing
         Settings(m, Sub(f)
                         Dim list = Field(Of ListView)(f, "ListViewTemplate")
                         before = list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()

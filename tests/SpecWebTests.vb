@@ -185,7 +185,7 @@ Public Class SpecWebTests
         Dim b = Tone(Path.Combine(d, "b.flac"), 1)
         Directory.CreateDirectory(Path.Combine(d, "b.ini")) ' in the way of the ini file
         Dim list As List(Of String) = Nothing
-        Dim title, pregain As String
+        Dim title As String = Nothing, pregain As String = Nothing
         Try
             FromAudioConversion(m, {b}, Sub(s)
                                             list = Listed(s)

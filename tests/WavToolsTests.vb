@@ -3,9 +3,13 @@ Imports System.Reflection
 
 Public Class WavToolsTests
 
+    ' Answers not yet used when a window closes (a failed step): stopped, so that they answer no later test's dialog
+    Private Shared ReadOnly pending As New List(Of System.Windows.Forms.Timer)
+
     ' Answers the next file dialog (Mono shows it as a form of its own) with the given files, as a user types them
     Private Shared Sub FileDialogAnswer(ByVal ParamArray files() As String)
         Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
+        pending.Add(t)
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms
                                    If f.GetType().Name = "DialogForm" AndAlso f.Visible Then
@@ -36,6 +40,8 @@ Public Class WavToolsTests
                                         End Try
                                     End Sub)
                 Click(m, menuItem)
+                pending.ForEach(Sub(t) t.Stop())
+                pending.Clear()
             End Sub)
         If err IsNot Nothing Then Throw New Exception("In " & GetType(TForm).Name & ": " & err.Message, err)
     End Sub
@@ -170,10 +176,10 @@ Public Class WavToolsTests
                                                    n.Checked = True
                                                Next
                                                Click(g, "ButtonGroupTo")
-                                               Field(Of TextBox)(g, "TextBoxInputName").Text = "pair"
+                                               Field(Of TextBox)(g, "TextBoxInputName").Text = "group"
                                                Click(g, "ButtonOK")
                                            End Sub)
-        Dim output = Path.Combine(d, "pair.flac")
+        Dim output = Path.Combine(d, "group.flac")
         Assert.Equal(3, Channels(output))
         Assert.Equal("L R LFE", Tool("mediainfo", "--Inform=Audio;%ChannelLayout% """ & output & """").Trim())
         Assert.Equal(Raw(files(2)), Raw(output, "remix 3"))
@@ -275,14 +281,16 @@ Public Class WavToolsTests
     Public Sub VolumeRefusesToMuteAllChannels()
         Dim d = NewFolder()
         Dim file = Tone(Path.Combine(d, "m.wav"), 1)
+        Dim results As Integer
         Closed.Clear()
         Volume(file, Sub(f)
                          Field(Of DataGridView)(f, "DataGridViewMute").Rows(0).Cells(2).Value = True
                          Field(Of DataGridView)(f, "DataGridViewMute").Rows(0).Cells(3).Value = True
                          Click(f, "ButtonChangeVolume")
+                         results = Field(Of DataGridView)(f, "DataGridViewResult").Rows.Count
                      End Sub)
         Assert.Contains(Closed, Function(s) s.Contains("Not all channels can be muted"))
-        Assert.False(IO.File.Exists(Path.Combine(AppData, "Encoding", "Temp.wav")) AndAlso IO.File.GetLastWriteTime(Path.Combine(AppData, "Encoding", "Temp.wav")) > IO.File.GetLastWriteTime(file))
+        Assert.Equal(0, results)
     End Sub
 
     ' GAPS 6 row 24: Save Result before any volume change leaves the file (and its tags) as it was
@@ -292,16 +300,120 @@ Public Class WavToolsTests
         Dim file = Tone(Path.Combine(d, "s.flac"), 1)
         Tool("metaflac", "--set-tag=ARTIST=Someone """ & file & """")
         Dim samples = Raw(file)
+        Dim lost As Boolean
         Answer = DialogResult.Yes
         Try
-            Volume(file, Sub(f) Click(f, "ButtonSaveResult"))
+            Volume(file, Sub(f)
+                             'a lost file is reported with DialogErrorMessage when the window reloads it
+                             Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
+                             AddHandler t.Tick, Sub()
+                                                    For Each e In Application.OpenForms.OfType(Of DialogErrorMessage).Where(Function(x) x.Visible).ToList()
+                                                        lost = True
+                                                        e.Close()
+                                                    Next
+                                                End Sub
+                             t.Start()
+                             Click(f, "ButtonSaveResult")
+                             t.Stop()
+                         End Sub)
         Finally
             Answer = DialogResult.OK
         End Try
-        Console.WriteLine("DBG " & String.Join(" // ", Closed) & " :: " & String.Join(" ", IO.Directory.GetFiles(d)))
+        Assert.False(lost)
         Assert.True(IO.File.Exists(file))
         Assert.Equal(samples, Raw(file))
         Assert.Contains("ARTIST=Someone", Tags(file))
+    End Sub
+#End Region
+
+#Region "WAV/W64 headers and channel masks"
+    Private Class Header
+        Public Start, Size, StartHeader, LenHeader, ByteRate, Mask As Long
+        Public BlockAlign, Channels, Bits As Integer
+        Public Extensible As Boolean
+    End Class
+
+    Private Shared Function ReadHeader(ByVal file As String, ByVal w64 As Boolean) As Header
+        Dim h As New Header
+        Using r As New BinaryReader(IO.File.OpenRead(file))
+            If w64 Then
+                h.Start = AudioToolBox.StartOfData64(r, h.Size, h.StartHeader, h.LenHeader, h.ByteRate, h.BlockAlign, h.Mask, h.Channels, h.Bits, h.Extensible)
+            Else
+                h.Start = AudioToolBox.StartOfData(r, h.Size, h.StartHeader, h.LenHeader, h.ByteRate, h.BlockAlign, h.Mask, h.Channels, h.Bits, h.Extensible)
+            End If
+        End Using
+        Return h
+    End Function
+
+    ' sox writes WAVE_FORMAT_EXTENSIBLE and a "fact" chunk for 6 channels / 24 bits: the data is found behind it
+    <Fact>
+    Public Sub StartOfDataReadsAnExtensibleWavPastItsFactChunk()
+        Dim file = Tone(Path.Combine(NewFolder(), "six.wav"), 1, 6, 48000, 24)
+        Dim h = ReadHeader(file, False)
+        Assert.Equal(80, h.Start)
+        Assert.Equal(New FileInfo(file).Length - 80, h.Size)
+        Assert.Equal({20L, 40L, 48000L * 18, &H3FL}, {h.StartHeader, h.LenHeader, h.ByteRate, h.Mask})
+        Assert.Equal({18, 6, 24}, {h.BlockAlign, h.Channels, h.Bits})
+        Assert.True(h.Extensible)
+    End Sub
+
+    <Fact>
+    Public Sub StartOfData64ReadsAWave64File()
+        Dim file = Tone(Path.Combine(NewFolder(), "b.w64"), 1)
+        Dim h = ReadHeader(file, True)
+        Assert.Equal(104, h.Start)
+        Assert.Equal(New FileInfo(file).Length - 104, h.Size)
+        Assert.Equal({64L, 16L}, {h.StartHeader, h.LenHeader})
+        Assert.Equal({2, 16}, {h.Channels, h.Bits})
+        Assert.Equal(0, ReadHeader(file, False).Start)
+    End Sub
+
+    ' A data chunk longer than the file, and a file that is no RIFF at all, give no start of data
+    <Fact>
+    Public Sub StartOfDataRefusesATruncatedWavAndAFlac()
+        Dim d = NewFolder()
+        Dim wav = Tone(Path.Combine(d, "t.wav"), 1)
+        Dim bytes = IO.File.ReadAllBytes(wav)
+        IO.File.WriteAllBytes(wav, bytes.Take(bytes.Length - 100).ToArray())
+        Dim h = ReadHeader(wav, False)
+        Assert.Equal({0L, 0L}, {h.Start, h.Size})
+        Assert.Equal(0, ReadHeader(Tone(Path.Combine(d, "t.flac"), 1), False).Start)
+    End Sub
+
+    <Fact>
+    Public Sub ConvertFromLittleIsUnsigned()
+        Assert.Equal(4294967295L, AudioToolBox.ConvertFromLittle(&HFF, &HFF, &HFF, &HFF))
+        Assert.Equal(&H1020304050607L, AudioToolBox.ConvertFromLittle(New Byte() {7, 6, 5, 4, 3, 2, 1, 0}))
+    End Sub
+
+    <Fact>
+    Public Sub ChannelSpecsCountFrontSideBackTopAndLfe()
+        Dim spec = "", names = ""
+        AudioToolBox.DeriveChannelSpecs(&HE3F, spec, names)
+        Assert.Equal("3/2/2/1.1", spec)
+        Assert.Equal("FL FR FC LFE BL BR SL SR TC", names)
+    End Sub
+
+    ' A plain Wav has no mask: the default of its channel count; a Flac carries it in its WAVEFORMATEXTENSIBLE_CHANNEL_MASK tag
+    <Fact>
+    Public Sub ChannelMaskFromAPlainWavAndFromAFlacTag()
+        MainWindow()
+        Dim d = NewFolder()
+        Dim wav = Path.Combine(d, "plain6.wav")
+        Tool("sox", "-n -c 6 -r 48000 -b 16 -t wavpcm """ & wav & """ synth 1 sine 440")
+        Dim flac = Tone(Path.Combine(d, "y.flac"), 1, 3)
+        Tool("metaflac", "--set-tag=WAVEFORMATEXTENSIBLE_CHANNEL_MASK=0XB """ & flac & """")
+        Dim channels = "0", bits = "0", mask As Long, spec = "", names = "", found As Boolean
+        AudioToolBox.DeriveChannelMask(wav, "PCM", "Wave", channels, bits, mask, spec, names, found)
+        Assert.False(found)
+        Assert.Equal({"6", "16"}, {channels, bits})
+        Assert.Equal(&H60F, mask)
+        Assert.Equal("FL FR FC LFE SL SR", names)
+        channels = "3" : spec = ""
+        AudioToolBox.DeriveChannelMask(flac, "FLAC", "FLAC", channels, bits, mask, spec, names, found)
+        Assert.True(found)
+        Assert.Equal(&HB, mask)
+        Assert.Equal("2/0/0.1", spec)
     End Sub
 #End Region
 

@@ -10,7 +10,7 @@ export HOME="$(mktemp -d)"
 trap 'rm -rf "$HOME"' EXIT
 bash stubs/install.sh stubs/bin
 set +e
-MONO_IOMAP=all xvfb-run -a mono "$RUNNER" tests/bin/AudioMuxer.Tests.dll -noshadow -parallel none "$@" | tee "$HOME/xunit.out"
+MONO_IOMAP=all timeout 2400 xvfb-run -a mono "$RUNNER" tests/bin/AudioMuxer.Tests.dll -noshadow -parallel none "$@" | tee "$HOME/xunit.out"
 rc=${PIPESTATUS[0]}
 total=$(grep -oE 'Total: [0-9]+' "$HOME/xunit.out" | tail -1 | grep -oE '[0-9]+')
 failed=$(grep -oE 'Failed: [0-9]+' "$HOME/xunit.out" | tail -1 | grep -oE '[0-9]+')

@@ -10,20 +10,6 @@ Public Class CueSplitTests
         "  TRACK 02 AUDIO", "    TITLE ""Two""", "    PERFORMER ""Guest""", "    INDEX 01 00:01:00",
         "  TRACK 03 AUDIO", "    TITLE ""Three""", "    INDEX 01 00:02:00"}
 
-    ' Answers a file dialog of the program (Mono shows it as a form of its own) with the given file
-    Friend Shared Sub ChooseFile(ByVal dialog As FileDialog, ByVal file As String)
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               If Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm") Then
-                                   t.Stop()
-                                   Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                                   DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = file
-                                   DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
-                               End If
-                           End Sub
-        t.Start()
-    End Sub
-
     Private Shared Function WriteCue(ByVal folder As String, ByVal name As String, ByVal ParamArray lines() As String) As String
         Dim f = Path.Combine(folder, name)
         File.WriteAllLines(f, lines, Text.Encoding.GetEncoding(28591))
@@ -42,7 +28,7 @@ Public Class CueSplitTests
                        For Each b In options
                            Field(Of CheckBox)(m, b).Checked = True
                        Next
-                       If cueFile IsNot Nothing Then ChooseFile(Field(Of FileDialog)(m, "OpenFileDialog"), cueFile)
+                       If cueFile IsNot Nothing Then Choose(Field(Of FileDialog)(m, "OpenFileDialog"), cueFile)
                        Click(m, "CUESplit")
                        Return Lines(list)
                    End Function)

@@ -80,26 +80,7 @@ Public Class DvdMuxTests
         Return DirectCast(GetType(CommonDialog).GetField("form", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog), Form)
     End Function
 
-    ' The main window's open-file dialog (for the CUE file of CUESplit) answered with the given file; it opens in the file's
-    ' folder (Mono's dialog would stay in the folder of an earlier test, deleted since, and refuse every answer)
-    Private Shared Sub ChooseFile(ByVal dialog As FileDialog, ByVal file As String)
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
-        dialog.InitialDirectory = Path.GetDirectoryName(file)
-        Dim clicked = False
-        AddHandler t.Tick, Sub()
-                               If DialogForm(dialog).Visible Then
-                                   Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                                   DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = file
-                                   DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
-                                   clicked = True
-                               ElseIf clicked Then
-                                   t.Dispose()
-                               End If
-                           End Sub
-        t.Start()
-    End Sub
-
-    ' A WAV with a CUE sheet of the given track starts (seconds) for it, split into chapters with CUESplit
+    ' A WAV with a CUE sheet of the given track starts (CUE frames, 1/75 s) for it, split into chapters with CUESplit
     Private Sub AddWithCue(ByVal seconds As Double, ByVal starts As IEnumerable(Of Integer))
         Dim wav = Tone(Path.Combine(d, "album.wav"), seconds)
         Dim cue As New List(Of String) From {"PERFORMER ""Band""", "TITLE ""Album""", "FILE ""album.wav"" WAVE"}
@@ -114,7 +95,7 @@ Public Class DvdMuxTests
                 DropFiles(m, "AudioList", wav)
                 Dim list = Field(Of TreeView)(m, "AudioList")
                 list.SelectedNode = list.Nodes(0)
-                ChooseFile(Field(Of FileDialog)(m, "OpenFileDialog"), Path.Combine(d, "album.cue"))
+                Choose(Field(Of FileDialog)(m, "OpenFileDialog"), Path.Combine(d, "album.cue"))
                 Click(m, "CUESplit")
                 Assert.Equal(n, list.Nodes(0).Nodes(1).Nodes.Count)
             End Sub)
@@ -144,6 +125,15 @@ Public Class DvdMuxTests
         Dim be = Function(at As Integer) CInt(b(at)) << 24 Or CInt(b(at + 1)) << 16 Or CInt(b(at + 2)) << 8 Or b(at + 3)
         Dim pgcit = be(&HCC) * 2048
         Return b(pgcit + be(pgcit + 12) + 2)
+    End Function
+
+    ' Colour of a video's frame at the given time, in the middle of the slide's image (above the text)
+    Private Function ColorAt(ByVal video As String, ByVal seconds As String) As Drawing.Color
+        Dim png = Path.Combine(d, "frame.png")
+        Tool("ffmpeg", "-v error -y -ss " & seconds & " -i """ & video & """ -frames:v 1 """ & png & """")
+        Using b As New Drawing.Bitmap(png)
+            Return b.GetPixel(b.Width \ 2, b.Height * 2 \ 5)
+        End Using
     End Function
 
     Private Function Messages() As String
@@ -191,8 +181,10 @@ Public Class DvdMuxTests
 
         Assert.Contains("DVD created in", Messages())
         Assert.Contains("ISO File", Messages())
-        Assert.True(File.Exists(Path.Combine(AppData, "Encoding", "EncVid.m2v")), "HCenc output")
         Dim vob = Path.Combine(videoTs, "VTS_01_1.VOB")
+        ' each file shows its own image
+        Dim first = ColorAt(vob, "0.5"), second = ColorAt(vob, "1.5")
+        Assert.True(first.R > 150 And first.B < 100 And second.B > 150 And second.R < 100, first.ToString() & " " & second.ToString())
         Assert.InRange(Streams(vob)("pcm_dvd"), 1.9, 2.1)
         Assert.Contains("720,576", Tool("ffprobe", "-v error -select_streams v -show_entries stream=width,height -of csv=p=0 """ & vob & """"))
         Assert.Equal(2, Chapters(Path.Combine(videoTs, "VTS_01_0.IFO")))
@@ -201,12 +193,12 @@ Public Class DvdMuxTests
         Assert.Contains("/VIDEO_TS/VTS_01_1.VOB", Tool("isoinfo", "-f -i """ & iso & """"))
     End Sub
 
-    ' Split by CUE entries: one MPG (with a JPG thumbnail) per track, the slide images used as they are (no encoding)
+    ' Split by CUE entries: one MPG (with a JPG thumbnail and an ISO) per track, the slide images used as they are (no encoding)
     <Fact>
     Public Sub OneMpgPerCueEntry()
         AddWithCue(2, {0, 75})
         Run(Sub() DropFiles(m, "ImageList", Image("green.png", "green")))
-        Dvd("PAL (720x576) - 16:9", blankVideo:=False, encode:=False, split:="CUE Entries", thumbnails:=True)
+        Dvd("PAL (720x576) - 16:9", blankVideo:=False, encode:=False, iso:=True, split:="CUE Entries", thumbnails:=True)
         Dim report = ""
         Run(Sub() WhenShown(Of Global.AudioMuxer.DialogStatusReport)(Sub(f)
                                                                           report = Field(Of Control)(f, "TextBoxReport").Text
@@ -219,6 +211,7 @@ Public Class DvdMuxTests
         For Each mpg In mpgs
             Assert.InRange(Streams(mpg)("pcm_dvd"), 0.9, 1.1)
             Assert.True(File.Exists(Path.ChangeExtension(mpg, ".jpg")), mpg)
+            Assert.Contains("/VIDEO_TS/VTS_01_1.VOB", Tool("isoinfo", "-f -i """ & Path.ChangeExtension(mpg, ".iso") & """"))
             Assert.Contains(Path.GetFileName(mpg) & """ created.", report)
         Next
         Assert.False(Directory.Exists(videoTs))

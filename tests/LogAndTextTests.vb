@@ -13,7 +13,7 @@ Public Class LogAndTextTests
                                                                        action(f)
                                                                        Field(Of Button)(f, "OK_Button").PerformClick()
                                                                    End Sub)
-                CueSplitTests.ChooseFile(Field(Of FileDialog)(m, "OpenFileDialog"), cueFile)
+                Choose(Field(Of FileDialog)(m, "OpenFileDialog"), cueFile)
                 Click(m, "ConvertFormatOfCueFileToolStripMenuItem")
             End Sub)
     End Sub
@@ -44,7 +44,7 @@ Public Class LogAndTextTests
                                  shown.Add(Field(Of Control)(f, "TextBoxReport").Text)
                                  Field(Of Button)(f, "ButtonUTF8").PerformClick()
                                  shown.Add(Field(Of Control)(f, "TextBoxReport").Text)
-                                 CueSplitTests.ChooseFile(Field(Of FileDialog)(f, "SaveFileDialog"), saved)
+                                 Choose(Field(Of FileDialog)(f, "SaveFileDialog"), saved)
                                  Field(Of Button)(f, "ButtonSave").PerformClick()
                              End Sub)
         Assert.StartsWith("PERFORMER ""CafÃ© MÃ¼ller""", shown(0))
@@ -64,7 +64,7 @@ Public Class LogAndTextTests
         Answer = DialogResult.Yes
         Try
             ConvertText(cueFile, Sub(f)
-                                     CueSplitTests.ChooseFile(Field(Of FileDialog)(f, "SaveFileDialog"), target)
+                                     Choose(Field(Of FileDialog)(f, "SaveFileDialog"), target)
                                      Field(Of Button)(f, "ButtonSave").PerformClick()
                                  End Sub)
         Finally
@@ -91,7 +91,7 @@ Public Class LogAndTextTests
             Run(Sub()
                     WhenShown(Of Global.AudioMuxer.DialogLogReport)(Sub(f)
                                                                          report = Field(Of Control)(f, "TextBoxReport").Text
-                                                                         CueSplitTests.ChooseFile(Field(Of FileDialog)(f, "SaveFileDialog"), saved)
+                                                                         Choose(Field(Of FileDialog)(f, "SaveFileDialog"), saved)
                                                                          Field(Of Button)(f, "ButtonSave").PerformClick()
                                                                          Field(Of Button)(f, "OK_Button").PerformClick()
                                                                      End Sub)

@@ -4,22 +4,6 @@ Imports AM = AudioMuxer.AudioMuxer
 Public Class ProjectAndSettingsTests
 
 #Region "Helpers"
-    ' Answers a file dialog of the program as a user does: types the name into Mono's dialog and presses Open/Save
-    Private Shared Sub WhenFileDialog(ByVal dialog As FileDialog, ByVal file As String)
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               Dim f = DirectCast(Inner(dialog, GetType(CommonDialog), "form"), Form)
-                               If f Is Nothing OrElse Not f.Visible Then Return
-                               t.Stop()
-                               DirectCast(Inner(dialog, GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = file
-                               DirectCast(Inner(dialog, GetType(FileDialog), "openSaveButton"), Button).PerformClick()
-                           End Sub
-        t.Start()
-    End Sub
-
-    Private Shared Function Inner(ByVal target As Object, ByVal t As Type, ByVal name As String) As Object
-        Return t.GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(target)
-    End Function
 
     Private Shared Function AudioTexts(ByVal m As AM) As List(Of String)
         Dim l As New List(Of String)
@@ -81,7 +65,7 @@ Public Class ProjectAndSettingsTests
             Assert.Equal(6, audio.Count)
             ' Save Project (no project yet) goes to Save As
             Run(Sub()
-                    WhenFileDialog(Field(Of FileDialog)(m, "SaveFileDialog"), proj)
+                    Choose(Field(Of FileDialog)(m, "SaveFileDialog"), proj)
                     Click(m, "SaveProjectToolStripMenuItem")
                 End Sub)
             Assert.Equal("AudioMuxer 0.9.6.2 - " & proj, Run(Function() m.Text))
@@ -100,7 +84,7 @@ Public Class ProjectAndSettingsTests
             Run(Sub()
                     Field(Of ComboBox)(m, "ComboBoxOutputFormat").SelectedItem = "MKV"
                     Field(Of ComboBox)(m, "ComboBoxFlacLevel").SelectedItem = "8"
-                    WhenFileDialog(Field(Of FileDialog)(m, "OpenFileDialog"), proj)
+                    Choose(Field(Of FileDialog)(m, "OpenFileDialog"), proj)
                     Click(m, "LoadProjectToolStripMenuItem")
                 End Sub)
             Assert.Equal(audio, Run(Function() AudioTexts(m)))
@@ -128,7 +112,7 @@ Public Class ProjectAndSettingsTests
             "glbImageFile=/old/place/c.png | DEFAULT", "glbImageFile=/old/place/none.png"})
         Try
             Run(Sub()
-                    WhenFileDialog(Field(Of FileDialog)(m, "OpenFileDialog"), proj)
+                    Choose(Field(Of FileDialog)(m, "OpenFileDialog"), proj)
                     Click(m, "LoadProjectToolStripMenuItem")
                 End Sub)
             Assert.Equal({d & "\a.wav", "  PCM (16bits) | 48000Hz | 1 536 kb/s | 2Ch | Wave", "  00:00:02.000 |  |  |  |  |  | a | 01",
@@ -283,7 +267,7 @@ Public Class ProjectAndSettingsTests
                                                                      WhenShown(Of AppFreeDTSConfirm)(Sub(c)
                                                                                                          If confirm Then Field(Of CheckBox)(c, "CheckBoxConfirm").Checked = True : Click(c, "ButtonOK") Else c.Close()
                                                                                                      End Sub)
-                                                                     WhenFileDialog(Field(Of FileDialog)(k, "OpenFileDialog"), exe)
+                                                                     Choose(Field(Of FileDialog)(k, "OpenFileDialog"), exe)
                                                                      Click(k, "ButtonFreeDTS")
                                                                      shown.Add(Field(Of TextBox)(k, "TextBoxFreeDTS").Text)
                                                                      Click(k, "Cancel_Button")
@@ -309,11 +293,11 @@ Public Class ProjectAndSettingsTests
         Settings(m, Sub(f)
                         Dim list = Field(Of ListView)(f, "ListViewTemplate")
                         before = list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
-                        WhenFileDialog(Field(Of FileDialog)(f, "SaveFileDialogTemplate"), template)
+                        Choose(Field(Of FileDialog)(f, "SaveFileDialogTemplate"), template)
                         Click(f, "ButtonTemplSave")
                         list.Items(0).Selected = True
                         Click(f, "ButtonTemplDelete")
-                        WhenFileDialog(Field(Of FileDialog)(f, "OpenFileDialogTemplate"), template)
+                        Choose(Field(Of FileDialog)(f, "OpenFileDialogTemplate"), template)
                         Click(f, "ButtonTemplLoad")
                         after = list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
                     End Sub, save:=False)

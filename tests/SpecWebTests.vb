@@ -57,19 +57,6 @@ Public Class SpecWebTests
         Return IO.File.ReadAllLines(file, Text.Encoding.GetEncoding(28591))
     End Function
 
-    ' Answers a file dialog as a user does: types the name into Mono's dialog and presses Open/Save
-    Private Shared Sub WhenFileDialog(ByVal dialog As FileDialog, ByVal file As String)
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               Dim f = DirectCast(GetType(CommonDialog).GetField("form", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog), Form)
-                               If f Is Nothing OrElse Not f.Visible Then Return
-                               t.Stop()
-                               DirectCast(GetType(FileDialog).GetField("fileNameComboBox", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog), ComboBox).Text = file
-                               DirectCast(GetType(FileDialog).GetField("openSaveButton", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog), Button).PerformClick()
-                           End Sub
-        t.Start()
-    End Sub
-
     ' Back to the SpecWeb state of a first start: no SpecWeb path, default settings, no default ini
     Private Shared Sub NoSpecWeb(ByVal m As AM)
         File.Delete(DefaultIni)
@@ -215,7 +202,7 @@ Public Class SpecWebTests
                             Click(f, "ButtonTemplAdd")
                             WhenShown(Of AppSettingsSpecWeb)(
                                 Sub(w)
-                                    WhenFileDialog(Field(Of FileDialog)(w, "OpenFileDialog"), SpecWebExe)
+                                    Choose(Field(Of FileDialog)(w, "OpenFileDialog"), SpecWebExe)
                                     Click(w, "ButtonSpecWeb")
                                     version = Field(Of TextBox)(w, "TextBoxLabSWVersion").Text
                                     WhenShown(Of SpecWebSettings)(Sub(s)
@@ -261,7 +248,7 @@ Public Class SpecWebTests
         Dim shown As New List(Of String)
         Try
             FromAudioConversion(m, {}, Sub(s)
-                                           WhenFileDialog(Field(Of FileDialog)(s, "OpenFileDialog"), mine)
+                                           Choose(Field(Of FileDialog)(s, "OpenFileDialog"), mine)
                                            Click(s, "OpenSpecWebIniToolStripMenuItem")
                                            shown.Add(Field(Of ComboBox)(s, "ComboBoxMethod").SelectedItem)
                                            shown.Add(Field(Of ComboBox)(s, "ComboBoxArcTanMode").SelectedItem)
@@ -269,7 +256,7 @@ Public Class SpecWebTests
                                            shown.Add(Field(Of TextBox)(s, "TextBoxLabSpeakerSettings").Text)
                                            shown.Add(Field(Of CheckBox)(s, "CheckBoxUseZag").Checked.ToString())
                                            shown.Add(Field(Of TextBox)(s, "TextBoxLabZagGainSettings").Text)
-                                           WhenFileDialog(Field(Of FileDialog)(s, "SaveFileDialog"), copy)
+                                           Choose(Field(Of FileDialog)(s, "SaveFileDialog"), copy)
                                            WhenShown(Of StatusMessage)(Sub(x) x.Close())
                                            Click(s, "SaveAsToolStripMenuItem")
                                        End Sub)

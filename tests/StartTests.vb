@@ -9,4 +9,24 @@ Public Class StartTests
         Assert.DoesNotContain(Closed, Function(s) s.Contains("ImgBurn.exe not found"))
     End Sub
 
+    <Fact>
+    Public Sub InstallCheckNamesEachMissingTool()
+        Dim m = MainWindow()
+        Dim mkvextract = Path.Combine(AppData, "Muxing", "mkvextract.exe")
+        File.Move(mkvextract, mkvextract & ".away")
+        Try
+            Dim report As String = ""
+            Dim args As Object() = {report}
+            Assert.False(CBool(Run(Function() CallPrivateByRef(m, "CheckInstallation", args))))
+            Assert.Contains("mkvextract.exe", CStr(args(0)))
+            Assert.DoesNotContain("sox.exe", CStr(args(0)))
+        Finally
+            File.Move(mkvextract & ".away", mkvextract)
+        End Try
+    End Sub
+
+    Private Shared Function CallPrivateByRef(ByVal target As Object, ByVal name As String, ByVal args As Object()) As Object
+        Return target.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, args)
+    End Function
+
 End Class

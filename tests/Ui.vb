@@ -3,6 +3,7 @@ Imports System.Reflection
 Imports System.Threading
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: Ui.StopStaleAnswers>
 
 Public Module Ui
     Private uiThread As Thread
@@ -11,6 +12,22 @@ Public Module Ui
     ' Captions of the message boxes closed since the last Reset, and the answer each gets
     Public ReadOnly Closed As New List(Of String)
     Public Answer As DialogResult = DialogResult.OK
+    ' Answers (WhenShown, Choose) still waiting for their dialog: a test's unused answer must not answer a later test
+    Private ReadOnly waiting As New List(Of System.Windows.Forms.Timer)
+
+    <AttributeUsage(AttributeTargets.Assembly)>
+    Public Class StopStaleAnswersAttribute
+        Inherits Xunit.Sdk.BeforeAfterTestAttribute
+        Public Overrides Sub Before(ByVal methodUnderTest As MethodInfo)
+            If uiThread Is Nothing Then Return
+            Run(Sub()
+                    For Each t In waiting
+                        t.Dispose()
+                    Next
+                    waiting.Clear()
+                End Sub)
+        End Sub
+    End Class
 
     ' Run code on the UI thread (the thread that owns the program's forms)
     Public Sub Run(ByVal action As Action)
@@ -72,6 +89,7 @@ Public Module Ui
     ' Close a modal form of the given type as soon as it shows, with the given result, after running an action on it
     Public Sub WhenShown(Of TForm As Form)(ByVal action As Action(Of TForm))
         Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
+        waiting.Add(t)
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms
                                    If TypeOf f Is TForm AndAlso f.Visible Then
@@ -83,6 +101,46 @@ Public Module Ui
                            End Sub
         t.Start()
     End Sub
+
+    ' Answers the next showings of a file or folder dialog of the program (Mono shows each as a form of its own) as a
+    ' user does: types the name (several files as "a" "b") or picks the folder and presses Open/Save/OK; Nothing cancels
+    Public Sub Choose(ByVal dialog As CommonDialog, ByVal ParamArray answers() As String)
+        Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim queue As New Queue(Of String)(answers)
+        Dim shown As Boolean = False
+        ' Mono reopens a file dialog in the folder it last used, and refuses every answer when that folder is gone
+        If TypeOf dialog Is FileDialog AndAlso answers(0) IsNot Nothing AndAlso Directory.Exists(Path.GetDirectoryName(answers(0).Trim(""""c))) Then
+            DirectCast(dialog, FileDialog).InitialDirectory = Path.GetDirectoryName(answers(0).Trim(""""c))
+        End If
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
+        waiting.Add(t)
+        AddHandler t.Tick, Sub()
+                               Dim f = DirectCast(GetType(CommonDialog).GetField("form", flags).GetValue(dialog), Form)
+                               If f Is Nothing OrElse Not f.Visible Then
+                                   shown = False
+                                   Return
+                               End If
+                               If shown Then Return
+                               shown = True
+                               Dim name = queue.Dequeue()
+                               If queue.Count = 0 Then t.Stop()
+                               If name Is Nothing Then
+                                   f.DialogResult = DialogResult.Cancel
+                               ElseIf TypeOf dialog Is FolderBrowserDialog Then
+                                   DirectCast(dialog, FolderBrowserDialog).SelectedPath = name
+                                   DirectCast(GetType(FolderBrowserDialog).GetField("okButton", flags).GetValue(dialog), Button).PerformClick()
+                               Else
+                                   DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = name
+                                   DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
+                               End If
+                           End Sub
+        t.Start()
+    End Sub
+
+    ' Several files as a user types them into a file dialog
+    Public Function Quoted(ByVal ParamArray files() As String) As String
+        Return String.Join(" ", files.Select(Function(x) """" & x & """"))
+    End Function
 
     ' The program's default instance of a form (My.Forms.X), as the program itself reaches it
     Public Function DefaultForm(Of TForm As Form)() As TForm

@@ -62,8 +62,8 @@ Public Class ConversionTests
         c.SelectedIndex = c.Items.IndexOf(item)
     End Sub
 
-    ' The given stream fields (codec, channels, sample rate unless told) of the first audio stream, as ffprobe reads them
-    Private Shared Function Probe(ByVal file As String, Optional ByVal entries As String = "codec_name,channels,sample_rate") As String
+    ' The given fields (codec, sample rate, channels unless told) of the first audio stream, as ffprobe lists them
+    Private Shared Function Probe(ByVal file As String, Optional ByVal entries As String = "codec_name,sample_rate,channels") As String
         Return Tool("ffprobe", "-v error -select_streams a:0 -show_entries stream=" & entries & " -of csv=p=0 """ & file & """").Trim()
     End Function
 
@@ -143,7 +143,7 @@ Public Class ConversionTests
                              Click(t, "ButtonFlac")
                          End Sub)
         Dim flac = Path.Combine(out, "a.flac")
-        Assert.Equal("flac,48000,6", Probe(flac, "codec_name,sample_rate,channels"))
+        Assert.Equal("flac,48000,6", Probe(flac))
         Assert.Equal(1.0, Seconds(flac), 2)
         Assert.Equal({flac}, Directory.GetFiles(out))
         Assert.Equal({src}, Directory.GetFiles(d))
@@ -161,7 +161,7 @@ Public Class ConversionTests
                              Click(t, "ButtonQaac")
                          End Sub)
         Dim m4a = Path.Combine(d, "a.m4a")
-        Assert.Equal("aac,48000,2", Probe(m4a, "codec_name,sample_rate,channels"))
+        Assert.Equal("aac,48000,2", Probe(m4a))
         Assert.Equal("Sine,Tester", Tool("ffprobe", "-v error -show_entries format_tags=title,artist -of csv=p=0 """ & m4a & """").Trim())
         Assert.False(File.Exists(Path.Combine(d, "a.tmp.wav")))
         Assert.Empty(Closed)
@@ -266,7 +266,6 @@ Public Class ConversionTests
     ' Only the listed audio types are taken; AAC/M4A/MP4 only when qaac and the Nero decoder are both set
     <Fact>
     Public Sub DropTakesAudioTypesOnlyAndAacOnlyWithQaacAndNero()
-        Dim m = MainWindow()
         Dim effects As New List(Of DragDropEffects)
         Dim drag = Sub(t As TB, file As String)
                        Dim e As New DragEventArgs(New DataObject(DataFormats.FileDrop, {file}), 0, 0, 0, DragDropEffects.All, DragDropEffects.None)

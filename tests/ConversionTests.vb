@@ -80,19 +80,6 @@ Public Class ConversionTests
         Return Tone(Path.Combine(folder, "a.wav"), 1, 6, 48000, 16)
     End Function
 
-    ' Answers a file dialog as a user does: types the names into Mono's dialog and presses Open
-    Private Shared Sub WhenFileDialog(ByVal dialog As FileDialog, ByVal ParamArray files() As String)
-        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               Dim f = DirectCast(GetType(CommonDialog).GetField("form", flags).GetValue(dialog), Form)
-                               If f Is Nothing OrElse Not f.Visible Then Return
-                               t.Stop()
-                               DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = String.Join(" ", files.Select(Function(x) """" & x & """"))
-                               DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
-                           End Sub
-        t.Start()
-    End Sub
 #End Region
 
 #Region "J12 one test per conversion button"
@@ -457,7 +444,7 @@ Public Class ConversionTests
         Run(Sub()
                 WhenShown(Of ConvertToSPDIF)(Sub(f)
                                                  Try
-                                                     WhenFileDialog(Field(Of OpenFileDialog)(f, "GetAudioDialog"), ac3, dts)
+                                                     Ui.Choose(Field(Of OpenFileDialog)(f, "GetAudioDialog"), Quoted(ac3, dts))
                                                      Click(f, "SelectAudio")
                                                      listed.AddRange(Field(Of ListBox)(f, "ListBoxAudio").Items.Cast(Of String))
                                                      Field(Of CheckBox)(f, "CheckBoxFlacExport").Checked = True
@@ -493,7 +480,7 @@ Public Class ConversionTests
         Run(Sub()
                 WhenShown(Of ConvertToSPDIF)(Sub(f)
                                                  Try
-                                                     WhenFileDialog(Field(Of OpenFileDialog)(f, "GetAudioDialog"), ac3, bad)
+                                                     Ui.Choose(Field(Of OpenFileDialog)(f, "GetAudioDialog"), Quoted(ac3, bad))
                                                      Click(f, "SelectAudio")
                                                      Click(f, "ButtonConvert")
                                                  Finally

@@ -16,7 +16,6 @@ Public Class MkvMuxTests
 
     Public Sub New()
         Closed.Clear()
-        Reports.Clear()
         ' the encoders as the settings dialog sets them, then the main window updated as its OK does
         Dim u = Path.Combine(AppData, "UserTools")
         AM.glbQaacPath = Path.Combine(u, "qaac.exe")
@@ -24,6 +23,7 @@ Public Class MkvMuxTests
         AM.glbFreeDTSPath = Path.Combine(u, "ffdcaenc.exe")
         Run(Sub()
                 WatchReports()
+                GetType(AM).GetField("AudioDirectory", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(m, "")
                 Field(Of ComboBox)(m, "ComboBoxOutputFormat").SelectedItem = "MKV"
                 m.UpdateMainForm(AM.glbDefaultOutput)
             End Sub)
@@ -32,6 +32,8 @@ Public Class MkvMuxTests
     ' The main window is shared by all tests: empty its lists, put its options and the encoders back
     Public Sub Dispose() Implements IDisposable.Dispose
         Run(Sub()
+                watcher.Dispose()
+                answering.ForEach(Sub(remove) remove())
                 m.ClearAudioListTasks()
                 Field(Of ListBox)(m, "ImageList").Items.Clear()
                 For Each b In {"CheckBoxMKVIso", "CheckBoxMKV4GB", "CheckBoxMKVShortNames", "CheckBoxMKVWriteCD", "CheckBoxMKVReTag", "CheckBoxMKVExport", "CheckBoxSplitFiles"}
@@ -46,6 +48,8 @@ Public Class MkvMuxTests
                 Field(Of ComboBox)(m, "ComboBoxOutputFormat").SelectedItem = startOutput
                 m.UpdateMainForm(AM.glbDefaultOutput)
                 CallPrivate(m, "UpdateTitleBar", False, True)
+                ' the save dialog would open in this test's folder, deleted below
+                GetType(AM).GetField("AudioDirectory", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(m, "")
             End Sub)
         Closed.Clear()
         Answer = DialogResult.OK
@@ -54,42 +58,39 @@ Public Class MkvMuxTests
     End Sub
 
 #Region "Helpers"
-    ' Answers the next showings of a save or folder dialog (Mono's own dialog forms) as a user does: types the name or
-    ' picks the folder and presses Save/OK; Nothing presses Cancel
-    Private Shared Sub Answers(ByVal dialog As CommonDialog, ByVal ParamArray names() As String)
+    ' Answers the next showings of a save or folder dialog (Mono shows each as a form of its own) as a user does: types
+    ' the name or picks the folder and presses Save/OK; Nothing presses Cancel. Answered on each showing of the form, as
+    ' the dialog may close and open again (after a message box) between two ticks of a timer
+    Private ReadOnly answering As New List(Of Action)
+
+    Private Sub Answers(ByVal dialog As CommonDialog, ByVal ParamArray names() As String)
         Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim f = DirectCast(GetType(CommonDialog).GetField("form", flags).GetValue(dialog), Form)
         Dim queue As New Queue(Of String)(names)
-        Dim shown As Boolean = False
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               Dim f = DirectCast(GetType(CommonDialog).GetField("form", flags).GetValue(dialog), Form)
-                               If f Is Nothing OrElse Not f.Visible Then
-                                   shown = False
-                                   Return
-                               End If
-                               If shown Then Return
-                               shown = True
-                               Dim name = queue.Dequeue()
-                               If queue.Count = 0 Then t.Stop()
-                               If name Is Nothing Then
-                                   f.DialogResult = DialogResult.Cancel
-                               ElseIf TypeOf dialog Is FolderBrowserDialog Then
-                                   DirectCast(dialog, FolderBrowserDialog).SelectedPath = name
-                                   DirectCast(GetType(FolderBrowserDialog).GetField("okButton", flags).GetValue(dialog), Button).PerformClick()
-                               Else
-                                   DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = name
-                                   DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
-                               End If
-                           End Sub
-        t.Start()
+        Dim shown As EventHandler = Sub()
+                                        If Not f.Visible OrElse queue.Count = 0 Then Return
+                                        Dim name = queue.Dequeue()
+                                        f.BeginInvoke(New Action(Sub()
+                                                                     If name Is Nothing Then
+                                                                         f.DialogResult = DialogResult.Cancel
+                                                                     ElseIf TypeOf dialog Is FolderBrowserDialog Then
+                                                                         DirectCast(dialog, FolderBrowserDialog).SelectedPath = name
+                                                                         DirectCast(GetType(FolderBrowserDialog).GetField("okButton", flags).GetValue(dialog), Button).PerformClick()
+                                                                     Else
+                                                                         DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = name
+                                                                         DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
+                                                                     End If
+                                                                 End Sub))
+                                    End Sub
+        AddHandler f.VisibleChanged, shown
+        answering.Add(Sub() RemoveHandler f.VisibleChanged, shown)
     End Sub
 
-    ' Texts of the error and status report dialogs, closed as they show
-    Private Shared ReadOnly Reports As New List(Of String)
-    Private Shared watcher As System.Windows.Forms.Timer
+    ' Texts of the error and status report dialogs, closed as they show during the test
+    Private ReadOnly Reports As New List(Of String)
+    Private watcher As System.Windows.Forms.Timer
 
-    Private Shared Sub WatchReports()
-        If watcher IsNot Nothing Then Return
+    Private Sub WatchReports()
         watcher = New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler watcher.Tick, Sub()
                                      For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()

@@ -122,6 +122,8 @@ Public Module Ui
                                End If
                                If shown Then Return
                                shown = True
+                               ' the program may close the dialog and show it again before the next tick
+                               AddHandler f.VisibleChanged, Sub(o, ev) If Not f.Visible Then shown = False
                                Dim name = queue.Dequeue()
                                If queue.Count = 0 Then t.Stop()
                                If name Is Nothing Then

@@ -8,6 +8,8 @@ dotnet build tests/AudioMuxer.Tests.vbproj -nologo -v q -o tests/bin
 RUNNER="$(find "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3" -name xunit.console.exe -path '*net472*' | head -1)"
 export HOME="$(mktemp -d)"
 trap 'rm -rf "$HOME"' EXIT
+# a user's HOME has a Desktop folder: Mono's file dialogs fall back to it when their last folder is gone
+mkdir -p "$HOME/Desktop"
 bash stubs/install.sh stubs/bin
 set +e
 MONO_IOMAP=all timeout 2400 xvfb-run -a mono "$RUNNER" tests/bin/AudioMuxer.Tests.dll -noshadow -parallel none "$@" | tee "$HOME/xunit.out"

@@ -264,7 +264,7 @@ Partial Public Class AudioMuxer
         End If
 
         'Audio of the MKV to Wav (AVCHD/Blu-ray take AC-3 and DTS as they are)
-        If bSuccess And Not (bBD And (strFormat.Contains("AC-3") Or strFormat.Contains("DTS"))) Then
+        If bSuccess And Not (bBD And (strFormat.Contains("AC3") Or strFormat.Contains("DTS"))) Then
             AudioToolBox.DeleteFile(glbAppDataPath & "\Eac3to\log.txt")
             glbArgumentString = """" & strMKVFile & """ 2: """ & strWavFile & """"
             If glbMKVExportFormat = "CDWav" Or glbMKVExportFormat = "DTSWav" Then glbArgumentString = glbArgumentString & " -resampleto44100 -down16"
@@ -304,7 +304,7 @@ Partial Public Class AudioMuxer
                     End If
                     If strFormat.Contains("DTS") Then
                         oMeta.WriteLine("A_DTS, """ & strMKVFile & """, track=2")
-                    ElseIf strFormat.Contains("AC-3") Then
+                    ElseIf strFormat.Contains("AC3") Then
                         oMeta.WriteLine("A_AC3, """ & strMKVFile & """, track=2")
                     Else
                         oMeta.WriteLine("A_LPCM, """ & strWavFile & """")

@@ -226,7 +226,7 @@ Partial Public Class AudioToolBox
                             StrNeroTemp = StrNeroTemp & " -simple"
                         End If
                         StrNeroTemp = StrNeroTemp & " -progressnumbers"
-                    ElseIf glbFlacLevel = "8" Then
+                    ElseIf StrTargetExtension = ".flac" And glbFlacLevel = "8" Then
                         StrNeroTemp = StrNeroTemp & " -progressnumbers"
                     End If
                     'Store command string

@@ -502,6 +502,7 @@ Public Class AudioVolume
                 glbArgumentString = glbSoXInputOptions & " | " & glbSoXInputFile & " | " & glbSoXOutputOptions & " | " & glbSoXOutputFile & " | " & glbSoXOutputExtraOptions & " | " & glbSoXAMOptions
                 Dim frmEnc As New ProgressSoX
                 glbDisplayText = ""
+                glbSuccess = True
                 frmEnc.Text = "Performing Volume Change..."
                 frmEnc.Owner = Me
                 frmEnc.ShowDialog()

@@ -125,13 +125,13 @@ Module QaacStandIn
         Return CInt(Math.Floor(dSeconds / 60)) & ":" & (dSeconds Mod 60).ToString("00.0", Globalization.CultureInfo.InvariantCulture)
     End Function
 
-    ' OGG style (CHAPTER01=hh:mm:ss.sss, CHAPTER01NAME=...) or "hh:mm:ss.sss title" lines to an ffmetadata file.
+    ' OGG style (CHAPTER01=hh:mm:ss.sss, CHAPTER01NAME=..., in any case as qaac reads them) or "hh:mm:ss.sss title" lines to an ffmetadata file.
     Private Function ChapterMetadata(ByVal strChapters As String, ByVal dDuration As Double) As String
         Dim lstStarts As New List(Of Double)
         Dim lstNames As New List(Of String)
         For Each strLine As String In File.ReadAllLines(strChapters)
-            Dim ogg As Match = Regex.Match(strLine, "^CHAPTER\d+=(\d+):(\d+):(\d+(?:\.\d+)?)")
-            Dim name As Match = Regex.Match(strLine, "^CHAPTER\d+NAME=(.*)$")
+            Dim ogg As Match = Regex.Match(strLine, "(?i)^CHAPTER\d+=(\d+):(\d+):(\d+(?:\.\d+)?)")
+            Dim name As Match = Regex.Match(strLine, "(?i)^CHAPTER\d+NAME=(.*)$")
             Dim plain As Match = Regex.Match(strLine, "^(\d+):(\d+):(\d+(?:\.\d+)?)\s*(.*)$")
             If ogg.Success Then
                 lstStarts.Add(CInt(ogg.Groups(1).Value) * 3600 + CInt(ogg.Groups(2).Value) * 60 + Val(ogg.Groups(3).Value))

@@ -31,23 +31,9 @@ Public Class ExtractTests
         End Try
     End Sub
 
-    ' Answers the next file dialog of the tool (Mono shows it as a form of its own) with the file, as a user types it
-    Private Shared Sub WhenFileDialog(ByVal dialog As FileDialog, ByVal file As String)
-        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               Dim f = DirectCast(GetType(CommonDialog).GetField("form", flags).GetValue(dialog), Form)
-                               If f Is Nothing OrElse Not f.Visible Then Return
-                               t.Stop()
-                               DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = file
-                               DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
-                           End Sub
-        t.Start()
-    End Sub
-
-    ' Select Audio of the tool, answered with the file
-    Private Shared Sub Choose(ByVal f As Form, ByVal file As String)
-        WhenFileDialog(Field(Of FileDialog)(f, "GetAudioDialog"), file)
+    ' Select Audio of the tool, its file dialog answered with the file
+    Private Shared Sub SelectSource(ByVal f As Form, ByVal file As String)
+        Choose(Field(Of FileDialog)(f, "GetAudioDialog"), file)
         Click(f, "SelectAudio")
     End Sub
 
@@ -67,7 +53,7 @@ Public Class ExtractTests
     Private Shared Function Extract(ByVal f As Form, ByVal track As String, ByVal target As String) As List(Of String)
         Dim tree = Field(Of TreeView)(f, "TreeViewAudio")
         tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text.StartsWith(track))
-        WhenFileDialog(Field(Of FileDialog)(f, "SaveFileDialog"), target)
+        Choose(Field(Of FileDialog)(f, "SaveFileDialog"), target)
         WhenShown(Of StatusMessage)(Sub(s) s.Close())
         Click(f, "ButtonExtract")
         Dim l As New List(Of String)
@@ -148,7 +134,7 @@ Public Class ExtractTests
         Dim target = Path.Combine(d, "Output.ac3")
         Dim listed As New List(Of String), main As New List(Of String)
         InTool(Of AudioBD)("ExtractAudioFromBlurayToolStripMenuItem", Sub(f)
-                                                                          Choose(f, index)
+                                                                          SelectSource(f, index)
                                                                           listed = Lines(f)
                                                                           main = Extract(f, "3: AC3", target)
                                                                       End Sub)
@@ -171,7 +157,7 @@ Public Class ExtractTests
         Dim target = Path.Combine(d, "Output.flac")
         Dim main As New List(Of String)
         InTool(Of AudioBD)("ExtractAudioFromBlurayToolStripMenuItem", Sub(f)
-                                                                          Choose(f, mpls)
+                                                                          SelectSource(f, mpls)
                                                                           Field(Of CheckBox)(f, "CheckBoxFlacExport").Checked = True
                                                                           Field(Of CheckBox)(f, "CheckBoxReTag").Checked = False
                                                                           Field(Of CheckBox)(f, "CheckBoxSPDIF").Checked = True
@@ -216,7 +202,7 @@ Public Class ExtractTests
         File.WriteAllText(index, "INDX0200")
         Dim listed As New List(Of String)
         InTool(Of AudioBD)("ExtractAudioFromBlurayToolStripMenuItem", Sub(f)
-                                                                          Choose(f, index)
+                                                                          SelectSource(f, index)
                                                                           listed = Lines(f)
                                                                       End Sub)
         Assert.Empty(listed)
@@ -229,7 +215,7 @@ Public Class ExtractTests
         Dim d = NewFolder()
         Dim index = MakeBluray(d)
         InTool(Of AudioBD)("ExtractAudioFromBlurayToolStripMenuItem", Sub(f)
-                                                                          Choose(f, index)
+                                                                          SelectSource(f, index)
                                                                           Dim tree = Field(Of TreeView)(f, "TreeViewAudio")
                                                                           tree.SelectedNode = tree.Nodes(0).Nodes(0)
                                                                           Click(f, "ButtonExtract")
@@ -250,7 +236,7 @@ Public Class ExtractTests
         Dim target = Path.Combine(d, "Output.mp2")
         Dim listed As New List(Of String), main As New List(Of String)
         InTool(Of AudioDVDV)("ExtractAudioFromDVDVToolStripMenuItem", Sub(f)
-                                                                          Choose(f, Path.Combine(videoTs, "VIDEO_TS.IFO"))
+                                                                          SelectSource(f, Path.Combine(videoTs, "VIDEO_TS.IFO"))
                                                                           listed = Lines(f)
                                                                           main = Extract(f, "3: MP2", target)
                                                                       End Sub)
@@ -275,14 +261,14 @@ Public Class ExtractTests
         Dim first As New List(Of String), streams As New List(Of String), second As New List(Of String), main As New List(Of String)
         InTool(Of AudioDVDV)("ExtractAudioFromDVDVToolStripMenuItem", Sub(f)
                                                                           Dim tree = Field(Of TreeView)(f, "TreeViewAudio")
-                                                                          Choose(f, Path.Combine(videoTs, "VIDEO_TS.IFO"))
+                                                                          SelectSource(f, Path.Combine(videoTs, "VIDEO_TS.IFO"))
                                                                           first = Lines(f)
                                                                           tree.SelectedNode = tree.Nodes(0)
                                                                           CallPrivate(f, "TreeViewAudio_DoubleClick", tree, EventArgs.Empty)
                                                                           streams = Lines(f)
                                                                           Field(Of CheckBox)(f, "CheckBoxSPDIF").Checked = True
                                                                           main = Extract(f, "2: AC3", target)
-                                                                          Choose(f, Path.Combine(videoTs, "VTS_02_0.IFO"))
+                                                                          SelectSource(f, Path.Combine(videoTs, "VTS_02_0.IFO"))
                                                                           second = Lines(f)
                                                                       End Sub)
         Assert.Equal({"VTS_01: VTS_01_1.VOB+VTS_01_2.VOB", "VTS_02: VTS_02_1.VOB"}, first)
@@ -303,7 +289,7 @@ Public Class ExtractTests
         File.WriteAllText(Path.Combine(d, "VIDEO_TS.IFO"), "DVDVIDEO-VMG")
         Dim listed As New List(Of String)
         InTool(Of AudioDVDV)("ExtractAudioFromDVDVToolStripMenuItem", Sub(f)
-                                                                          Choose(f, Path.Combine(d, "VIDEO_TS.IFO"))
+                                                                          SelectSource(f, Path.Combine(d, "VIDEO_TS.IFO"))
                                                                           listed = Lines(f)
                                                                       End Sub)
         Assert.Empty(listed)

@@ -238,6 +238,7 @@ Public Class WavToolsTests
         Tool("metaflac", "--set-tag=ARTIST=Someone --set-tag=TITLE=Song """ & file & """")
         Dim before, result As Double
         Answer = DialogResult.Yes
+        Global.AudioMuxer.AudioMuxer.glbSuccess = False ' as after a start
         Try
             Volume(file, Sub(f)
                              before = Stat(f, "DataGridViewStats", 1, 1)

@@ -33,7 +33,6 @@ Public Class MkvMuxTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Run(Sub()
                 watcher.Dispose()
-                answering.ForEach(Sub(remove) remove())
                 m.ClearAudioListTasks()
                 Field(Of ListBox)(m, "ImageList").Items.Clear()
                 For Each b In {"CheckBoxMKVIso", "CheckBoxMKV4GB", "CheckBoxMKVShortNames", "CheckBoxMKVWriteCD", "CheckBoxMKVReTag", "CheckBoxMKVExport", "CheckBoxSplitFiles"}
@@ -58,34 +57,6 @@ Public Class MkvMuxTests
     End Sub
 
 #Region "Helpers"
-    ' Answers the next showings of a save or folder dialog (Mono shows each as a form of its own) as a user does: types
-    ' the name or picks the folder and presses Save/OK; Nothing presses Cancel. Answered on each showing of the form, as
-    ' the dialog may close and open again (after a message box) between two ticks of a timer
-    Private ReadOnly answering As New List(Of Action)
-
-    Private Sub Answers(ByVal dialog As CommonDialog, ByVal ParamArray names() As String)
-        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Dim f = DirectCast(GetType(CommonDialog).GetField("form", flags).GetValue(dialog), Form)
-        Dim queue As New Queue(Of String)(names)
-        Dim shown As EventHandler = Sub()
-                                        If Not f.Visible OrElse queue.Count = 0 Then Return
-                                        Dim name = queue.Dequeue()
-                                        f.BeginInvoke(New Action(Sub()
-                                                                     If name Is Nothing Then
-                                                                         f.DialogResult = DialogResult.Cancel
-                                                                     ElseIf TypeOf dialog Is FolderBrowserDialog Then
-                                                                         DirectCast(dialog, FolderBrowserDialog).SelectedPath = name
-                                                                         DirectCast(GetType(FolderBrowserDialog).GetField("okButton", flags).GetValue(dialog), Button).PerformClick()
-                                                                     Else
-                                                                         DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = name
-                                                                         DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
-                                                                     End If
-                                                                 End Sub))
-                                    End Sub
-        AddHandler f.VisibleChanged, shown
-        answering.Add(Sub() RemoveHandler f.VisibleChanged, shown)
-    End Sub
-
     ' Texts of the error and status report dialogs, closed as they show during the test
     Private ReadOnly Reports As New List(Of String)
     Private watcher As System.Windows.Forms.Timer
@@ -124,9 +95,9 @@ Public Class MkvMuxTests
                 Field(Of CheckBox)(m, "CheckBoxMKVExport").Checked = format <> ""
                 If format <> "" Then Field(Of ComboBox)(m, "ComboBoxMKVExport").SelectedItem = format
                 If AM.glbSplitFiles Then
-                    Answers(Field(Of CommonDialog)(m, "FolderBrowserDialogDVD"), d)
+                    Choose(Field(Of CommonDialog)(m, "FolderBrowserDialogDVD"), d)
                 Else
-                    Answers(Field(Of CommonDialog)(m, "SaveFileDialog"), Path.Combine(d, "Output.mkv"))
+                    Choose(Field(Of CommonDialog)(m, "SaveFileDialog"), Path.Combine(d, "Output.mkv"))
                 End If
                 Click(m, "RunMuxer")
             End Sub)
@@ -312,7 +283,7 @@ Public Class MkvMuxTests
         Run(Sub()
                 Field(Of CheckBox)(m, "CheckBoxMKVExport").Checked = True
                 Field(Of ComboBox)(m, "ComboBoxMKVExport").SelectedItem = "FLAC"
-                Answers(Field(Of CommonDialog)(m, "SaveFileDialog"), Out("Output.mkv"), Nothing)
+                Choose(Field(Of CommonDialog)(m, "SaveFileDialog"), Out("Output.mkv"), Nothing)
                 Click(m, "RunMuxer")
             End Sub)
 

@@ -15,7 +15,10 @@ Partial Public Class AppSettings
                 Dim b As New Bitmap(20, 20, Imaging.PixelFormat.Format24bppRgb)
                 Dim g As Graphics = Graphics.FromImage(b)
                 g.FillRectangle(tmpBackground, New Rectangle(0, 0, 20, 20))
+                g.Dispose()
+                Dim oldImage As Image = BackColorPicker.Image
                 BackColorPicker.Image = b
+                If oldImage IsNot Nothing Then oldImage.Dispose()
                 CreateAndShowImage()
             End If
         End With
@@ -35,7 +38,10 @@ Partial Public Class AppSettings
                 Dim b As New Bitmap(20, 20, Imaging.PixelFormat.Format24bppRgb)
                 Dim g As Graphics = Graphics.FromImage(b)
                 g.FillRectangle(tmpFill, New Rectangle(0, 0, 20, 20))
+                g.Dispose()
+                Dim oldImage As Image = TextColorPicker.Image
                 TextColorPicker.Image = b
+                If oldImage IsNot Nothing Then oldImage.Dispose()
                 CreateAndShowImage()
             End If
         End With
@@ -55,7 +61,10 @@ Partial Public Class AppSettings
                 Dim b As New Bitmap(20, 20, Imaging.PixelFormat.Format24bppRgb)
                 Dim g As Graphics = Graphics.FromImage(b)
                 g.FillRectangle(tmpOutlineAsBrush, New Rectangle(0, 0, 20, 20))
+                g.Dispose()
+                Dim oldImage As Image = OutlineColorPicker.Image
                 OutlineColorPicker.Image = b
+                If oldImage IsNot Nothing Then oldImage.Dispose()
                 CreateAndShowImage()
             End If
         End With

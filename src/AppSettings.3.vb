@@ -72,14 +72,17 @@ Partial Public Class AppSettings
 
         gFill = Graphics.FromImage(bkgImage)
         gFill.FillRectangle(tmpBackground, New Rectangle(0, 0, 20, 20))
+        gFill.Dispose()
         BackColorPicker.Image = bkgImage
 
         gFill = Graphics.FromImage(fillImage)
         gFill.FillRectangle(tmpFill, New Rectangle(0, 0, 20, 20))
+        gFill.Dispose()
         TextColorPicker.Image = fillImage
 
         gFill = Graphics.FromImage(OutlineImage)
         gFill.FillRectangle(tmpOutlineAsBrush, New Rectangle(0, 0, 20, 20))
+        gFill.Dispose()
         OutlineColorPicker.Image = OutlineImage
 
         CreateAndShowImage()

@@ -278,6 +278,7 @@ Public Class AudioGroupFiles
     Private Sub ButtonSelectAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSelectAll.Click
         Dim bFound As Boolean = False
         Dim intSelectedIndex As Integer
+        Dim tnSelected As TreeNode = TreeViewGroupFiles.SelectedNode
 
         If Not TreeViewGroupFiles.SelectedNode Is Nothing Then
             intSelectedIndex = TreeViewGroupFiles.SelectedNode.Index
@@ -295,7 +296,11 @@ Public Class AudioGroupFiles
             End If
         Next i
 
-        TreeViewGroupFiles.SelectedNode = TreeViewGroupFiles.Nodes.Item(intSelectedIndex)
+        If Not tnSelected Is Nothing Then
+            TreeViewGroupFiles.SelectedNode = tnSelected
+        ElseIf TreeViewGroupFiles.Nodes.Count > 0 Then
+            TreeViewGroupFiles.SelectedNode = TreeViewGroupFiles.Nodes.Item(intSelectedIndex)
+        End If
 
         TreeViewGroupFiles.Focus()
         TreeViewGroupFiles.Refresh()
@@ -305,6 +310,7 @@ Public Class AudioGroupFiles
     Private Sub ButtonUnselectAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonUnselectAll.Click
         Dim bFound As Boolean = False
         Dim intSelectedIndex As Integer
+        Dim tnSelected As TreeNode = TreeViewGroupFiles.SelectedNode
 
         If Not TreeViewGroupFiles.SelectedNode Is Nothing Then
             intSelectedIndex = TreeViewGroupFiles.SelectedNode.Index
@@ -323,7 +329,11 @@ Public Class AudioGroupFiles
             End If
         Next i
 
-        TreeViewGroupFiles.SelectedNode = TreeViewGroupFiles.Nodes.Item(intSelectedIndex)
+        If Not tnSelected Is Nothing Then
+            TreeViewGroupFiles.SelectedNode = tnSelected
+        ElseIf TreeViewGroupFiles.Nodes.Count > 0 Then
+            TreeViewGroupFiles.SelectedNode = TreeViewGroupFiles.Nodes.Item(intSelectedIndex)
+        End If
         TreeViewGroupFiles.Focus()
         TreeViewGroupFiles.Refresh()
 

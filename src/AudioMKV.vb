@@ -77,7 +77,7 @@ Public Class AudioMKV
 
                     tmpDuration = AudioToolBox.GetDuration(AudioMuxer.glbNameOfInputFile)
 
-                    Dim iFile As New IO.StreamReader(AudioMuxer.glbAppDataPath & "\Eac3to\log.txt", AudioMuxer.glbLatin1Encoding)
+                    Using iFile As New IO.StreamReader(AudioMuxer.glbAppDataPath & "\Eac3to\log.txt", AudioMuxer.glbLatin1Encoding)
 
                     bTestLine = False
                     bModifyLine = False
@@ -121,7 +121,7 @@ Public Class AudioMKV
                         End If
                     End While
 
-                    iFile.Close()
+                    End Using
 
                     DisplayText(Filename)
                     ShowMainForm()

@@ -78,6 +78,8 @@ Partial Public Class AudioMuxer
         TrackNumber = 0
         If AudioList.SelectedNode.Level = 1 Then
             TrackNo = AudioList.SelectedNode.Parent.Index 'make sure you get to the main file parent node
+        ElseIf AudioList.SelectedNode.Level = 2 Then
+            TrackNo = AudioList.SelectedNode.Parent.Parent.Index 'make sure you get to the main file parent node
         Else
             TrackNo = AudioList.SelectedNode.Index 'main file parent node
         End If
@@ -95,8 +97,9 @@ Partial Public Class AudioMuxer
         For Counter = 0 To UBound(AudioDurationSplit)
             AudioDurationSplit(Counter) = Trim(AudioDurationSplit(Counter))
         Next
+        Dim sr As StreamReader = Nothing
         Try
-            Dim sr As New StreamReader(ChapterFile, glbLatin1Encoding)
+            sr = New StreamReader(ChapterFile, glbLatin1Encoding)
             Dim line As String = sr.ReadLine()
             If Not line Is Nothing Then
                 If Not line.StartsWith("CHAPTER") Then
@@ -485,6 +488,7 @@ TerminateChapterProcessing:
             End If
             Return True
         Catch ex As Exception
+            If sr IsNot Nothing Then sr.Close()
             ProcessCueSplit = False
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Message")
         End Try

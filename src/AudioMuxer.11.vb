@@ -161,6 +161,8 @@ Partial Public Class AudioMuxer
                                                 glbTagAlbum, glbTagDate, glbTagGenre, _
                                                 glbTagComment, glbTagTracks, glbTrackTimes, False)
                                 End If
+                            Else
+                                xSuccess = False
                             End If
                         End If
                     End If
@@ -417,7 +419,7 @@ Partial Public Class AudioMuxer
     End Sub
 
     Public Function ToHexColor(ByVal c As Color) As String
-        Return "#" & c.ToArgb().ToString("x").Substring(2)
+        Return "#" & c.ToArgb().ToString("x8").Substring(2)
     End Function
 
     Public Function ToRGB(ByVal strHexColor As String) As Integer
@@ -464,7 +466,9 @@ Partial Public Class AudioMuxer
 
         Try
             nFont = New Font(fontName, CSng(fontSize), CType(fontStyle, FontStyle))
-            Return nFont.FontFamily.Name = fontName
+            Using nFont
+                Return nFont.FontFamily.Name = fontName
+            End Using
         Catch e As Exception
             Return False
         End Try

@@ -157,6 +157,20 @@ Public Class CueSplitTests
         End Try
     End Sub
 
+    ' Re-Tag: closing the tag editor without Apply cancels the split
+    <Fact>
+    Public Sub ClosingTheTagEditorCancelsTheSplit()
+        Dim d = NewFolder()
+        Try
+            Run(Sub() WhenShown(Of Global.AudioMuxer.AudioTagFiles)(Sub(f) f.Close()))
+            Dim result = Split(Tone(Path.Combine(d, "album.wav"), 3), WriteCue(d, "album.cue", AlbumCue), "CheckBoxSplitAudioInFiles", "CheckBoxReTag")
+            Assert.Equal(Path.Combine(d, "album.wav"), result(0))
+            Assert.False(File.Exists(Path.Combine(d, "album.split-001.wav")))
+        Finally
+            Reset()
+        End Try
+    End Sub
+
     ' Use Current + Re-Tag: the chapters in the list are split; a track without performer of its own gets the album's
     <Fact>
     Public Sub UseCurrentReTagGivesTracksWithoutPerformerTheAlbumArtist()

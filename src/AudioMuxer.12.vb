@@ -65,13 +65,13 @@ Partial Public Class AudioMuxer
                 xSWIniWriter.WriteLine(";outputdevice=" & Val(xSWOutputDevice).ToString.Trim)
             End If
             xSWIniWriter.WriteLine("[gain]")
-            xSWIniWriter.WriteLine("pregain=" & Val(xSWPreGain / 10).ToString.Trim)
-            xSWIniWriter.WriteLine("lf=" & Val(xSWLFGain / 10).ToString.Trim)
-            xSWIniWriter.WriteLine("rf=" & Val(xSWRFGain / 10).ToString.Trim)
-            xSWIniWriter.WriteLine("c=" & Val(xSWCGain / 10).ToString.Trim)
-            xSWIniWriter.WriteLine("lfe=" & Val(xSWLFEGain / 10).ToString.Trim)
-            xSWIniWriter.WriteLine("ls=" & Val(xSWLSGain / 10).ToString.Trim)
-            xSWIniWriter.WriteLine("rs=" & Val(xSWRSGain / 10).ToString.Trim)
+            xSWIniWriter.WriteLine("pregain=" & Val(xSWPreGain / 10).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("lf=" & Val(xSWLFGain / 10).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("rf=" & Val(xSWRFGain / 10).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("c=" & Val(xSWCGain / 10).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("lfe=" & Val(xSWLFEGain / 10).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("ls=" & Val(xSWLSGain / 10).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("rs=" & Val(xSWRSGain / 10).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
             xSWIniWriter.WriteLine("[method]")
             If xSWMethod = "Slice" Then
                 xSWIniWriter.WriteLine("mode=slice")
@@ -94,21 +94,21 @@ Partial Public Class AudioMuxer
             Else
                 xSWIniWriter.WriteLine("panmode=CPP") ' = "Constant Power Panning"
             End If
-            xSWIniWriter.WriteLine("adjspkr=" & Val(xSWAdjSpeaker / 100).ToString.Trim)
-            xSWIniWriter.WriteLine("lsblend=" & Val(xSWLSBlend / 100).ToString.Trim)
-            xSWIniWriter.WriteLine("rsblend=" & Val(xSWRSBlend / 100).ToString.Trim)
+            xSWIniWriter.WriteLine("adjspkr=" & Val(xSWAdjSpeaker / 100).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("lsblend=" & Val(xSWLSBlend / 100).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("rsblend=" & Val(xSWRSBlend / 100).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
             xSWIniWriter.WriteLine("[slice]")
-            xSWIniWriter.WriteLine("stage1humidity=" & Val(xSWStage1 / 100).ToString.Trim)
-            xSWIniWriter.WriteLine("stage2humidity=" & Val(xSWStage2 / 100).ToString.Trim)
+            xSWIniWriter.WriteLine("stage1humidity=" & Val(xSWStage1 / 100).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("stage2humidity=" & Val(xSWStage2 / 100).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
             If xSWWrapRears = True Then
                 xSWIniWriter.WriteLine("wrap=on")
             Else
                 xSWIniWriter.WriteLine("wrap=off")
             End If
-            xSWIniWriter.WriteLine("stage3humidity=" & Val(xSWStage3 / 100).ToString.Trim)
+            xSWIniWriter.WriteLine("stage3humidity=" & Val(xSWStage3 / 100).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
 
             xSWIniWriter.WriteLine("[ambiance]")
-            xSWIniWriter.WriteLine("crossfade=" & Val(xSWCrossfade / 100).ToString.Trim)
+            xSWIniWriter.WriteLine("crossfade=" & Val(xSWCrossfade / 100).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
             xSWIniWriter.WriteLine("ambientmode=" & xSWAmbientmode.ToLower)
 
             xSWIniWriter.WriteLine("[fft]")
@@ -141,10 +141,10 @@ Partial Public Class AudioMuxer
             Else
                 xSWIniWriter.WriteLine("matchlevel=no")
             End If
-            xSWIniWriter.WriteLine("outputlevel=" & Val(xSWPeakLevel / 10).ToString.Trim)
-            xSWIniWriter.WriteLine("center2fronts=" & Val(xSWC2FLevel / 10).ToString.Trim)
-            xSWIniWriter.WriteLine("lfe2fronts=" & Val(xSWLFE2FLevel / 10).ToString.Trim)
-            xSWIniWriter.WriteLine("rears2fronts=" & Val(xSWR2FLevel / 10).ToString.Trim)
+            xSWIniWriter.WriteLine("outputlevel=" & Val(xSWPeakLevel / 10).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("center2fronts=" & Val(xSWC2FLevel / 10).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("lfe2fronts=" & Val(xSWLFE2FLevel / 10).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
+            xSWIniWriter.WriteLine("rears2fronts=" & Val(xSWR2FLevel / 10).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim)
             xSWIniWriter.WriteLine("[outputfile]")
             xSWIniWriter.WriteLine("channels=mch")
             xSWIniWriter.WriteLine("bitdepth=24")

@@ -5,6 +5,7 @@ Imports System.Management
 Imports Microsoft.Win32
 Imports System.Math
 Imports System.Text
+Imports System.Globalization
 
 Partial Public Class AudioMuxer
     Inherits System.Windows.Forms.Form
@@ -44,43 +45,43 @@ Partial Public Class AudioMuxer
                                     xLineSplit(i) = Trim(xLineSplit(i))
                                 Next
                                 If xLineSplit(0) = "pregain" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -15 And xSplitValue <= 15 Then
                                             xSWPreGain = Fix(xSplitValue * 10)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "lf" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -110 And xSplitValue <= 15 Then
                                             xSWLFGain = Fix(xSplitValue * 10)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "rf" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -110 And xSplitValue <= 15 Then
                                             xSWRFGain = Fix(xSplitValue * 10)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "c" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -110 And xSplitValue <= 15 Then
                                             xSWCGain = Fix(xSplitValue * 10)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "lfe" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -110 And xSplitValue <= 15 Then
                                             xSWLFEGain = Fix(xSplitValue * 10)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "ls" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -110 And xSplitValue <= 15 Then
                                             xSWLSGain = Fix(xSplitValue * 10)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "rs" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -110 And xSplitValue <= 15 Then
                                             xSWRSGain = Fix(xSplitValue * 10)
                                         End If
@@ -104,55 +105,55 @@ Partial Public Class AudioMuxer
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "imagewidth" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= 0 And xSplitValue <= 360 Then
                                             xSWImageWidth = Fix(xSplitValue)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "centerwidth" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= 0 And xSplitValue <= 119 Then
                                             xSWCenterWidth = Fix(xSplitValue)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "frontwidth" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= 0 And xSplitValue <= 120 Then
                                             xSWFrontWidth = Fix(xSplitValue)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "adjspkr" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= 0 And xSplitValue <= 1 Then
                                             xSWAdjSpeaker = Fix(xSplitValue * 100)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "lsblend" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= 0 And xSplitValue <= 1 Then
                                             xSWLSBlend = Fix(xSplitValue * 100)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "rsblend" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= 0 And xSplitValue <= 1 Then
                                             xSWRSBlend = Fix(xSplitValue * 100)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "stage1humidity" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= 0 And xSplitValue <= 1 Then
                                             xSWStage1 = Fix(xSplitValue * 100)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "stage2humidity" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= 0 And xSplitValue <= 1 Then
                                             xSWStage2 = Fix(xSplitValue * 100)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "stage3humidity" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= 0 And xSplitValue <= 1 Then
                                             xSWStage3 = Fix(xSplitValue * 100)
                                         End If
@@ -181,31 +182,31 @@ Partial Public Class AudioMuxer
                                         xSWMatchLevel = False
                                     End If
                                 ElseIf xLineSplit(0) = "outputlevel" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -30 And xSplitValue <= 0 Then
                                             xSWPeakLevel = Fix(xSplitValue * 10)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "center2fronts" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -6 And xSplitValue <= 6 Then
                                             xSWC2FLevel = Fix(xSplitValue * 10)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "lfe2fronts" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -18 And xSplitValue <= 0 Then
                                             xSWLFE2FLevel = Fix(xSplitValue * 10)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "rears2fronts" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -9 And xSplitValue <= 3 Then
                                             xSWR2FLevel = Fix(xSplitValue * 10)
                                         End If
                                     End If
                                 ElseIf xLineSplit(0) = "rotation" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= -180 And xSplitValue <= 180 Then
                                             xSWRotation = Fix(xSplitValue)
                                         End If
@@ -253,7 +254,7 @@ Partial Public Class AudioMuxer
                                         xSWUseVST = False
                                     End If
                                 ElseIf xLineSplit(0) = "crossfade" Then
-                                    If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                    If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                         If xSplitValue >= 0 And xSplitValue <= 1 Then
                                             xSWCrossfade = Fix(xSplitValue * 100)
                                         End If
@@ -304,7 +305,7 @@ Partial Public Class AudioMuxer
                                     xSWAskIniOverwrite = False
                                 End If
                             ElseIf xLineSplit(0) = "outputdevice" Then
-                                If Double.TryParse(xLineSplit(1), xSplitValue) Then
+                                If Double.TryParse(xLineSplit(1), NumberStyles.Float, CultureInfo.InvariantCulture, xSplitValue) Then
                                     If (xSplitValue >= -1 And xSplitValue <= 9) Or (xSplitValue >= 100 And xSplitValue <= 106) Then
                                         xSWOutputDevice = Fix(xSplitValue)
                                     End If

@@ -17,7 +17,7 @@ Partial Public Class AudioMuxer
     Public Function ReadParameterFile(ByVal xParameterFile As String, ByRef xBackgroundC As String, ByRef xBackground As Brush, ByRef xFillC As String, ByRef xFill As Brush, ByRef xOutlineC As String, ByRef xOutline As Color, ByRef xOutlineAsBrush As Brush, ByRef xOutlineType As String, ByRef xFont As Font, ByRef xOrientation As String, ByRef xTemplate As String, ByRef xVideoDVD As String, ByRef xVideoOther As String, ByRef xEncode As Boolean, ByRef xFontAutoSize As Boolean, ByRef xDefaultOutput As String, ByRef xSplitFiles As Boolean, ByRef xThumbNails As Boolean, ByRef xMKVExport As Boolean, ByRef xMKVExportFormat As String, ByRef xMKVExportIso As Boolean, ByRef xMKVExport4Gb As Boolean, ByRef xMKVExportShortNames As Boolean, ByRef xDVDExportIso As Boolean, ByRef xDVDEncoderProgress As Boolean, ByRef xBlankVideo As Boolean, ByRef xAutoUpdate As Boolean, ByRef xSplitFilesMethod As String, ByRef xAlignment As String, ByRef xThumbWidth As Integer, ByRef xThumbRounded As Boolean, ByRef xThumbReflection As Boolean, ByRef xThumbHorPos As String, ByRef xThumbVertPos As String, ByRef xLoopPlayback As Boolean, ByRef xTemplateEnabled As Boolean, ByRef xSurcodeEncoderProgress As Boolean, ByRef xMKVExportWriteCD As Boolean, ByRef xDTSHDPriority As Boolean, ByRef xResamplingMethod As String, ByRef xQaacPath As String, ByRef xQaacType As String, ByRef xQaacQuality As String, ByRef xNeroDecoderPath As String, ByRef xNeroAudioDecoder As Boolean, ByRef xMKVChapterFormat As String, ByRef xMKVExportReTag As Boolean, ByRef xFreeDTSPath As String, ByRef xMKVCmdLine As String, ByRef xDTSDecoderPriority As Boolean, ByRef xSpecWebPath As String, ByRef xSpecWebShowConsole As Boolean) As Boolean
         Dim TemplateFound As Boolean
         Dim Index As Integer
-        Dim Reader As StreamReader
+        Dim Reader As StreamReader = Nothing
         Dim ThumbWidth As Integer
         Dim rtc As Boolean
         Dim Fields(), FontParts() As String
@@ -280,6 +280,8 @@ Partial Public Class AudioMuxer
             Catch ex As Exception
                 rtc = False
                 DebugPrint("Read Param File --> Error: " & ex.Message)
+            Finally
+                If Reader IsNot Nothing Then Reader.Close()
             End Try
         Else
             rtc = True

@@ -60,7 +60,7 @@ Partial Public Class AudioMuxer
         CheckInstallation = blnResult
 
         'Delete unused files
-        If My.Application.Info.Version.ToString >= "0.9.4.8" Then
+        If My.Application.Info.Version >= New Version("0.9.4.8") Then
             DeleteFile(glbAppDataPath & "\Eac3to\avutil-49.dll")
             DeleteFile(glbAppDataPath & "\Eac3to\avutil-50.dll")
             DeleteFile(glbAppDataPath & "\Eac3to\avcodec.dll")
@@ -71,7 +71,7 @@ Partial Public Class AudioMuxer
             DeleteFile(glbAppDataPath & "\Eac3to\legal stuff\ffmpeg\compiling\mlpdec.patch")
         End If
 
-        If My.Application.Info.Version.ToString >= "0.9.4.9" Then
+        If My.Application.Info.Version >= New Version("0.9.4.9") Then
             DeleteFile(glbAppDataPath & "\Eac3to\aften.exe")
             DeleteFile(glbAppDataPath & "\Muxing\libiconv-2.dll")
             DeleteFile(glbAppDataPath & "\Muxing\libintl-8.dll")
@@ -84,7 +84,7 @@ Partial Public Class AudioMuxer
             DeleteFile(glbAppDataPath & "\SoX\cygwin1.dll")
         End If
 
-        If My.Application.Info.Version.ToString >= "0.9.6.2" Then
+        If My.Application.Info.Version >= New Version("0.9.6.2") Then
             DeleteFile(glbAppDataPath & "\MediaInfo\MediaInfo.dll")
         End If
 
@@ -337,7 +337,9 @@ Partial Public Class AudioMuxer
             rk = Registry.ClassesRoot.OpenSubKey(strCheck & "\Instance", False)
             For Each sbk As String In rk.GetSubKeyNames()
                 strName = sbk
-                strCheck = rk.OpenSubKey(strName).GetValue("FriendlyName", Nothing)
+                Using sk As RegistryKey = rk.OpenSubKey(strName)
+                    strCheck = sk.GetValue("FriendlyName", Nothing)
+                End Using
                 If strCheck IsNot Nothing Then
                     If strCheck = "DirectShow Filters" Then
                         RegKey1 = strName
@@ -355,7 +357,9 @@ Partial Public Class AudioMuxer
                     rk = Registry.ClassesRoot.OpenSubKey(strCheck & "\Instance", False)
                     For Each sbk As String In rk.GetSubKeyNames()
                         strName = sbk
-                        strCheck = rk.OpenSubKey(strName).GetValue("FriendlyName", Nothing)
+                        Using sk As RegistryKey = rk.OpenSubKey(strName)
+                            strCheck = sk.GetValue("FriendlyName", Nothing)
+                        End Using
                         If strCheck IsNot Nothing Then
                             If strCheck = "ArcSoft Audio Decoder HD" Then
                                 RegKey2 = strName
@@ -577,7 +581,7 @@ Partial Public Class AudioMuxer
                                     intBitRates = UBound(arrSplit3) + 1
                                     row.Item(3) = Round(Val(arrSplit3(0)))
                                     For intCount = 1 To 3
-                                        intOffset = CInt(Round(intCount * 0.25 * intBitRates))
+                                        intOffset = Math.Min(CInt(Round(intCount * 0.25 * intBitRates)), intBitRates - 1)
                                         row.Item(3 + intCount) = Round(Val(arrSplit3(intOffset)))
                                     Next
                                     row.Item(7) = 0

@@ -37,7 +37,7 @@ Partial Public Class AudioMuxer
                                ByVal xUpdateImageFilename As Boolean, ByVal xHD480WS As Boolean)
 
         Dim bHDBackImageAvailable As Boolean
-        Dim oTextImage, oSubImage, oSavedBackImage As System.Drawing.Bitmap
+        Dim oTextImage, oSubImage, oSavedBackImage, oPrevTextImage As System.Drawing.Bitmap
         Dim bSmallImage, bTempImage As Boolean
         Dim oBackImage, oSubGraph, oEmptyGraphics As System.Drawing.Graphics
         Dim align As StringAlignment
@@ -120,6 +120,7 @@ Partial Public Class AudioMuxer
                     xBmp = New Bitmap(xThumbWidth, xThumbHeight, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                     oEmptyGraphics = System.Drawing.Graphics.FromImage(xBmp)
                     oEmptyGraphics.FillRectangle(xBackground, New Rectangle(0, 0, xThumbWidth, xThumbHeight))
+                    oEmptyGraphics.Dispose()
                     TransformToRoundedCorners(xBmp, xThumbRounded, xThumbReflection, oThumbImage, oReflectionThumb)
                     xBmp.Dispose()
                 End If
@@ -129,6 +130,7 @@ Partial Public Class AudioMuxer
                 xBmp = New Bitmap(xThumbWidth, xThumbHeight, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                 oEmptyGraphics = System.Drawing.Graphics.FromImage(xBmp)
                 oEmptyGraphics.FillRectangle(System.Drawing.Brushes.GhostWhite, New Rectangle(0, 0, xThumbWidth, xThumbHeight))
+                oEmptyGraphics.Dispose()
                 TransformToRoundedCorners(xBmp, xThumbRounded, xThumbReflection, oThumbImage, oReflectionThumb)
                 xBmp.Dispose()
             End If
@@ -223,6 +225,7 @@ Partial Public Class AudioMuxer
                         oSavedBackImage.Dispose()
                     End If
                     If Not bHDBackImageAvailable Then
+                        oPrevTextImage = oTextImage
                         oTextImage = ResizeImage(avImageParts(0), i_SrcWidth, i_SrcHeight, True, True, xWideScreen)
                         If xBlur Then
                             glbDisplayText = avImageParts(0)
@@ -231,10 +234,13 @@ Partial Public Class AudioMuxer
                             My.Forms.ProgressBlur.Owner = Me
                             My.Forms.ProgressBlur.ShowDialog()
                             My.Forms.ProgressBlur.Dispose()
+                            oTextImage.Dispose()
                             oTextImage = New Bitmap(glbBitmap)
                         End If
                     End If
+                    oBackImage.Dispose()
                     oBackImage = Graphics.FromImage(oTextImage)
+                    If oPrevTextImage IsNot Nothing Then oPrevTextImage.Dispose()
                 Catch ex As Exception
                 End Try
             End If
@@ -312,7 +318,7 @@ Partial Public Class AudioMuxer
             Next
         ElseIf xOrientation = "Center" Then
             iCenterVerPos = i_Ver_Y_pos
-            iCountRow = VB.Int(iNoOfRows / 2)
+            iCountRow = Math.Max(VB.Int(iNoOfRows / 2), 0)
 
             For iCountTextRows = iCountRow To iNoOfRows
                 xRowFill = xFill
@@ -391,6 +397,7 @@ Partial Public Class AudioMuxer
                                 avDisplayLines(iShift - 1) = avDisplayLines(iShift)
                             Next
                             iNoOfRows = iNoOfRows - 1
+                            If i <= iNoOfRows Then i = i - 1
                         End If
                     Next
                     If xNTSCVideo Then
@@ -414,6 +421,7 @@ Partial Public Class AudioMuxer
                     Next
                     SaveAs4bppBMP(Mid(strFilename, 1, Len(strFilename) - 4) & ".sub.bmp", oSubImage)
                     oSubGraph.Dispose()
+                    oSubImage.Dispose()
                 End If
             End If
         Else
@@ -423,6 +431,9 @@ Partial Public Class AudioMuxer
             End Try
         End If
         oBackImage.Dispose()
+        oTextImage.Dispose()
+        If oThumbImage IsNot Nothing Then oThumbImage.Dispose()
+        If oReflectionThumb IsNot Nothing Then oReflectionThumb.Dispose()
     End Sub
 
     Private Function CreateSRTTimeFormat(ByVal xtime As String) As String

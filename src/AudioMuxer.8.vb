@@ -49,7 +49,9 @@ Partial Public Class AudioMuxer
         AudioConversion.Dispose()
         For iIndex = (LBound(strTmpArray)) To UBound(strTmpArray)
             If Trim(strTmpArray(iIndex)) <> "" Then
-                DeleteFile(strTmpArray(iIndex))
+                If glbCancel = False And glbSuccess = True Then
+                    DeleteFile(strTmpArray(iIndex))
+                End If
                 iLastIndex = iIndex
             End If
         Next
@@ -328,7 +330,8 @@ Partial Public Class AudioMuxer
                     oMuxBatchMKV.WriteLine(CueSplitString)
                     oMuxBatchMKV.Close()
                 Catch excError
-                    'do nothing
+                    MsgBox(excError.Message, MsgBoxStyle.Exclamation, "Error Message")
+                    Exit Sub
                 End Try
                 glbCancel = False
                 glbAudioFiles = 0

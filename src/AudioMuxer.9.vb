@@ -112,31 +112,6 @@ Partial Public Class AudioMuxer
                         ElseIf Mid(OggComment(i), 1, 5) = "TITLE" Then              'Title, Song Name
                             If bFirst Then
                                 strSongNameText = OggComment(i).Substring(5).Replace("|", "").Replace("""", "").Trim
-                                If bForQaac Then
-                                    strImageText = CreateImageText(strTrackPrefmr,
-                                                                strLangText,
-                                                                strDateText,
-                                                                strGenreText,
-                                                                strCommentText,
-                                                                strSongNameText,
-                                                                Format(iMinutes + 1, "0#"),
-                                                                glbMKVChapterFormat,
-                                                                strMKVChapter,
-                                                                iMinutes,
-                                                                True)
-                                Else
-                                    strImageText = CreateImageText(strPrefmrText,
-                                                                strLangText,
-                                                                strDateText,
-                                                                strGenreText,
-                                                                strCommentText,
-                                                                strSongNameText,
-                                                                Format(iMinutes + 1, "0#"),
-                                                                glbMKVChapterFormat,
-                                                                strMKVChapter,
-                                                                iMinutes,
-                                                                True)
-                                End If
                             Else
                                 strLangText = OggComment(i).Substring(5).Replace("|", "").Replace("""", "").Trim
                             End If
@@ -214,6 +189,33 @@ Partial Public Class AudioMuxer
                                     strIndex = ""
                                 End If
                             End If
+                        End If
+                    End If
+                    If bFirst Then
+                        If bForQaac Then
+                            strImageText = CreateImageText(strTrackPrefmr,
+                                                        strLangText,
+                                                        strDateText,
+                                                        strGenreText,
+                                                        strCommentText,
+                                                        strSongNameText,
+                                                        Format(iMinutes + 1, "0#"),
+                                                        glbMKVChapterFormat,
+                                                        strMKVChapter,
+                                                        iMinutes,
+                                                        True)
+                        Else
+                            strImageText = CreateImageText(strPrefmrText,
+                                                        strLangText,
+                                                        strDateText,
+                                                        strGenreText,
+                                                        strCommentText,
+                                                        strSongNameText,
+                                                        Format(iMinutes + 1, "0#"),
+                                                        glbMKVChapterFormat,
+                                                        strMKVChapter,
+                                                        iMinutes,
+                                                        True)
                         End If
                     End If
                     i = i + 1
@@ -385,6 +387,8 @@ Partial Public Class AudioMuxer
                 tStreamWriterChapter.Close()
                 bReturn = True
             Catch ex As Exception
+                If tStreamWriter IsNot Nothing Then tStreamWriter.Close()
+                If tStreamWriterChapter IsNot Nothing Then tStreamWriterChapter.Close()
                 MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Message")
             End Try
         End If

@@ -45,7 +45,7 @@ Partial Public Class AudioMuxer
         Xw = SrcBMP.Width
         Xh = SrcBMP.Height
         Dim DstBMP As New Bitmap(Xw, Xh, PixelFormat.Format32bppArgb)
-        Dim bmData As BitmapData = SrcBMP.LockBits(New Rectangle(0, 0, SrcBMP.Width, SrcBMP.Height), ImageLockMode.ReadOnly, SrcBMP.PixelFormat)
+        Dim bmData As BitmapData = SrcBMP.LockBits(New Rectangle(0, 0, SrcBMP.Width, SrcBMP.Height), ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb)
         Dim bmDStData As BitmapData = DstBMP.LockBits(New Rectangle(0, 0, DstBMP.Width, DstBMP.Height), ImageLockMode.ReadWrite, DstBMP.PixelFormat)
         MP = bmData.Stride
         For y = 0 To h
@@ -261,6 +261,7 @@ Partial Public Class AudioMuxer
         Else
             rad = 0
         End If
+        rr.Dispose()
         rr = RoundedCorners(0, 0, MaskBMP.Width, MaskBMP.Height, rad, False)
         g.FillPath(Brushes.White, rr)
         ResultBMP = New Bitmap(SrcBMP.Width, SrcBMP.Height, PixelFormat.Format32bppArgb)
@@ -270,13 +271,19 @@ Partial Public Class AudioMuxer
             SrcBMP.RotateFlip(RotateFlipType.RotateNoneFlipY)
             SrcBMP = AudioMuxer.StackBlur(SrcBMP, 5)
             g.FillRectangle(Brushes.Black, New Rectangle(0, 0, MaskBMP.Width, MaskBMP.Height))
+            rr.Dispose()
             rr = RoundedCorners(0, 0, MaskBMP.Width, MaskBMP.Height, rad, True)
             xRefl = CInt(Int(MaskBMP.Height / 4))
             If xRefl = 0 Then xRefl = 1
             Dim gBrush As New System.Drawing.Drawing2D.LinearGradientBrush(New Rectangle(0, 0, MaskBMP.Width, xRefl), Color.LightGray, Color.Black, Drawing2D.LinearGradientMode.Vertical)
             g.FillPath(gBrush, rr)
+            gBrush.Dispose()
             ReflSrcBMP = ApplyMask(SrcBMP, MaskBMP)
+            SrcBMP.Dispose()
         End If
+        rr.Dispose()
+        g.Dispose()
+        MaskBMP.Dispose()
     End Sub
 
 #End Region

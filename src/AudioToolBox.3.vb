@@ -360,7 +360,7 @@ Partial Public Class AudioToolBox
 
         If bExtensibleWav = True Then
 
-            Dim writer As BinaryWriter
+            Dim writer As BinaryWriter = Nothing
 
             Try
                 writer = New BinaryWriter(File.Open(strInputfile, FileMode.Open, FileAccess.ReadWrite))
@@ -368,7 +368,7 @@ Partial Public Class AudioToolBox
                 writer.Write(ConvertToLittle(NewChannelMask))
                 writer.Close()
             Catch ex As Exception
-
+                If writer IsNot Nothing Then writer.Close()
             End Try
         End If
 
@@ -382,7 +382,7 @@ Partial Public Class AudioToolBox
 
         'Create new instance of File stream
         Dim binreader As BinaryReader
-        Dim writer As BinaryWriter
+        Dim writer As BinaryWriter = Nothing
         bExtensibleWav = False
 
         binreader = New BinaryReader(New StreamReader(strInputfile).BaseStream)
@@ -409,7 +409,7 @@ Partial Public Class AudioToolBox
                 End If
                 writer.Close()
             Catch ex As Exception
-
+                If writer IsNot Nothing Then writer.Close()
             End Try
 
         End If

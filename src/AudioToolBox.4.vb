@@ -461,6 +461,7 @@ Partial Public Class AudioToolBox
             p.BeginOutputReadLine()
         End If
         p.WaitForExit()
+        p.Dispose()
     End Sub
 
     Public Shared Sub ReadTags(ByVal xSourceFile As String, ByRef xPerformer As String, ByRef xAlbum As String, ByRef xComment As String, ByRef xGenre As String, ByRef xDate As String, ByRef xTrackTitle As String, ByRef xTrackNumber As String, ByRef xTrackNumberTotal As String, ByRef xDiscNumber As String, ByRef xDiscNumberTotal As String, ByRef xAlbumPerformer As String, ByRef xCover As Boolean, ByRef xCoverFile As String, ByRef xCUEFile As String,ByVal xCueFormatNeededIsOgg As Boolean,ByVal bForQaac As boolean,ByVal bExtractCover As Boolean)
@@ -580,9 +581,14 @@ Partial Public Class AudioToolBox
                     'Write base64>Bin file
                     Dim binReader As New BinaryWriter(New streamwriter(xCoverFile).BaseStream)
                     Dim binDatas As Byte()
-                    binDatas = System.Convert.FromBase64String(strCode)
-                    binReader.Write(binDatas)
-                    binReader.Close()
+                    Try
+                        binDatas = System.Convert.FromBase64String(strCode)
+                        binReader.Write(binDatas)
+                    Catch ex As Exception
+                        xCoverFile = ""
+                    Finally
+                        binReader.Close()
+                    End Try
                 End If
 
             End If
@@ -613,6 +619,7 @@ Partial Public Class AudioToolBox
 
         If br.BaseStream.Length < x Then
             bErrorStructure = True
+            br.Close()
         Else
             br.BaseStream.Position = 0
             B = br.ReadBytes(x)
@@ -625,7 +632,7 @@ Partial Public Class AudioToolBox
             If B(0) = 68 AndAlso B(1) = 84 And B(2) = 83 And B(3) = 72 And B(4) = 68 And _
                            B(5) = 72 And B(6) = 68 And B(7) = 82 Then
                 xnd = 8
-                Do While xnd + 7 < x And Not DWFlag
+                Do While xnd + 32 < x And Not DWFlag
                     If B(xnd) = 65 AndAlso B(xnd + 1) = 85 And B(xnd + 2) = 80 And B(xnd + 3) = 82 And B(xnd + 4) = 45 And _
                                     B(xnd + 5) = 72 And B(xnd + 6) = 68 And B(xnd + 7) = 82 Then
                         DWFlag = True
@@ -666,6 +673,7 @@ Partial Public Class AudioToolBox
         Dim bTemp(3) As Byte
         If br.BaseStream.Length < x Then
             bErrorStructure = True
+            br.Close()
         Else
             br.BaseStream.Position = 0
             B = br.ReadBytes(x)
@@ -725,6 +733,8 @@ Partial Public Class AudioToolBox
                 Else
                     xStructureInError = True
                 End If
+            Else
+                xStructureInError = True
             End If
         Loop
         DTSWavStructureError = xStructureInError

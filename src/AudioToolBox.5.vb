@@ -20,13 +20,14 @@ Partial Public Class AudioToolBox
         RetVar = True
         Try
 
-            Dim reader As New System.IO.BinaryReader(New System.IO.StreamReader(xSourceFile).BaseStream)
+            Using reader As New System.IO.BinaryReader(New System.IO.StreamReader(xSourceFile).BaseStream)
             If reader.BaseStream.Length >= FileBufferSize Then
                 reader.BaseStream.Position = 0
                 FileBuffer = reader.ReadBytes(FileBufferSize)
                 reader.Close()
                 FoundOne = True
             End If
+            End Using
 
             If FoundOne Then
                 FindDTSSync(FileBuffer, DTSLoc)
@@ -213,8 +214,8 @@ Skip:
                                             &H4, &H0, &H10, 0}
 
         Try
-            Dim reader As New System.IO.BinaryReader(New System.IO.StreamReader(xSourceFile).BaseStream)
-            Dim writer As New System.IO.BinaryWriter(New System.IO.StreamWriter(TempFile).BaseStream)
+            Using reader As New System.IO.BinaryReader(New System.IO.StreamReader(xSourceFile).BaseStream)
+            Using writer As New System.IO.BinaryWriter(New System.IO.StreamWriter(TempFile).BaseStream)
 
             DataFileSize = reader.BaseStream.Length
             NoOfSets = CInt(Int(DataFileSize / WriteSize))
@@ -257,6 +258,8 @@ Skip:
             writer.Write(ConvertToLittle(Mod4Gb(DataFileSize)))
             reader.Close()
             writer.Close()
+            End Using
+            End Using
 
             DeleteFile(xSourceFile)
             My.Computer.FileSystem.MoveFile(TempFile, xSourceFile, True)
@@ -297,7 +300,7 @@ Skip:
         GigsPresent = 0
         If iSizeInBytes > 4294967295 Then
             'we wave files are 4 gig or larger
-            GigsPresent = CInt(Int(iSizeInBytes / 4294967295))
+            GigsPresent = CInt(Int(iSizeInBytes / 4294967296))
             ReturnSize = (iSizeInBytes - (GigsPresent * 4294967296))
         Else
             ReturnSize = iSizeInBytes
@@ -362,7 +365,7 @@ Skip:
             Case WaveFileLen
                 'we wave files are smaller than 4 gig
             Case Else
-                GigsPresent = CInt(Int(WaveFileLen / 4294967295))   'this is the number of 4gig files present
+                GigsPresent = CInt(Int(WaveFileLen / 4294967296))   'this is the number of 4gig files present
                 WaveFileLenBy4G = BytesAsNumericStart + (GigsPresent * 4294967296)
 
                 If WaveFileLenBy4G = WaveFileLen Then
@@ -848,7 +851,7 @@ ReturnSOD:
             Call DeleteDirectoryRecursive(DirSubsCt, ErrorFound)
         Next
 
-        DeleteDirectory(StartDirectory)
+        If Not DeleteDirectory(StartDirectory) Then ErrorFound = True
 
     End Sub 'DeleteDirectoryRecursive()
 

@@ -240,6 +240,7 @@ Partial Public Class AudioToolBox
 
                 'Extract the DTS raw stream out of the *.dts.wav
                 If Not AudioMuxer.glbCancel And AudioMuxer.glbReturnString.Contains("Done.") Then
+                    bolRetVal = True
                     If strOutputType = ".dts.wav" Then
                         AudioMuxer.glbArgumentString = strOutputFile
                         Dim myPFAWH As New ProgressWavAddHeader

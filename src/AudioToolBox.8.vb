@@ -48,7 +48,7 @@ Partial Public Class AudioToolBox
             For VarOuterCounter = 1 To TreeViewAudio.Nodes.Count
                 TreeViewAudio.SelectedNode = TreeViewAudio.Nodes(VarOuterCounter - 1)
                 StrAudioStreamString = TreeViewAudio.SelectedNode.Nodes(0).Text
-                StrNeroTemp = "" : StrNameOfFileToBeConverted = "" : StrNameOfTargetFile = "" : StrNeroTempExtension = ""
+                StrNeroTemp = "" : StrNameOfFileToBeConverted = "" : StrNameOfTargetFile = "" : StrNeroTempExtension = "" : StrMLPChanLayout = ""
                 StrTargetExtension = TgtExtension : StrNameOfCommand = TreeViewAudio.SelectedNode.Text : BoolExtractCore = False : StrExtractTemp = ""
                 'DeriveTgtFile updates the variable StrNameOfFileToBeConverted
                 DeriveTgtFile(VarOuterCounter - 1, StrTargetExtension, StrNameOfFileToBeConverted, StrNameOfTargetFile, StrNameOfCommand, StrNeroTempExtension, BoolExtractCore, StrExtractTemp)
@@ -69,7 +69,7 @@ Partial Public Class AudioToolBox
                     Else
                         BoolOverwrite = True
                     End If
-                ElseIf CheckBoxOverwrite.Checked = False Then
+                Else
                     BoolOverwrite = True
                 End If
                 If BoolOverwrite = True Then

@@ -29,7 +29,7 @@ Public Class AudioVolume
                 Else
                     DataGridViewInput.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = ""
                     If DataGridViewStats.Rows(1).Cells(e.ColumnIndex).Value <> "-inf" Then
-                        dValue1 = dValue2 + CDbl(DataGridViewStats.Rows(1).Cells(e.ColumnIndex).Value)
+                        dValue1 = dValue2 + Val(CStr(DataGridViewStats.Rows(1).Cells(e.ColumnIndex).Value).Replace(",", "."))
                         If dValue1 > 0 Then DataGridViewInput.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Clipping will occur" & vbCrLf & "Gain value will not be applied"
                     End If
                 End If
@@ -348,6 +348,7 @@ Public Class AudioVolume
             frmError.TextBoxError.Text = strMessage & strErrorFiles
             Beep()
             frmError.ShowDialog()
+            frmError.Dispose()
         End If
     End Sub
 
@@ -569,6 +570,7 @@ Public Class AudioVolume
                     Try
                         My.Computer.FileSystem.RenameFile(TextBoxFilename.Text, ReturnFilename(TextBoxFilename.Text) & ".tmp.flac")
                     Catch ex As Exception
+                        Throw
                     End Try
 
                     frmCpy = New ProgressCopyFile()

@@ -49,7 +49,11 @@ Public Class DialogConvertText
                             My.Computer.FileSystem.WriteAllText(.FileName, strOutputString, False, glbLatin1Encoding)
                         Catch ex As Exception
                             theWriteException = ex
-                            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Message")
+                            boolDone = False
+                            MsgBox("""" & .FileName & """ could not be written." & ControlChars.CrLf _
+                                       & theWriteException.Message & ControlChars.CrLf _
+                                       & "Please choose another output location/name.", _
+                                       MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Error Message")
                         End Try
                     Else
                         MsgBox("""" & .FileName & """ appears not to be writable." & ControlChars.CrLf _

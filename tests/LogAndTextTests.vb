@@ -53,7 +53,8 @@ Public Class LogAndTextTests
         Assert.Empty(Closed)
     End Sub
 
-    ' A save that fails after the target was found writable is reported (here: a target that refuses the text)
+    ' A save that fails after the target was found writable is reported and the save dialog asks again
+    ' (here: a target that refuses the text; the second time the user cancels)
     <Fact>
     Public Sub CueTextWriteFailureIsReported()
         Dim d = NewFolder()
@@ -64,7 +65,7 @@ Public Class LogAndTextTests
         Answer = DialogResult.Yes
         Try
             ConvertText(cueFile, Sub(f)
-                                     Choose(Field(Of FileDialog)(f, "SaveFileDialog"), target)
+                                     Choose(Field(Of FileDialog)(f, "SaveFileDialog"), target, Nothing)
                                      Field(Of Button)(f, "ButtonSave").PerformClick()
                                  End Sub)
         Finally

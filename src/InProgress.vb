@@ -37,7 +37,7 @@ Public Class ProgressTsMuxing
         End If
     End Sub
 
-    Private Sub ProgressTsMuxing_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressTsMuxing_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", vbYesNo) = vbYes Then
@@ -51,6 +51,8 @@ Public Class ProgressTsMuxing
                 glbCancel = True
                 ChangeDirectory(strCurDir)
                 Me.BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
         End If
 
@@ -170,6 +172,7 @@ Public Class ProgressTsMuxing
         End If
 
         myProcess.WaitForExit()
+        myProcess.Dispose()
 
     End Sub
 
@@ -249,13 +252,15 @@ Public Class ProgressWavAddHeader
     End Sub
 
     ' Closing event : if the form is closed by the BackGroundWorker completion, not asked for confirmation
-    Private Sub ProgressWavAddHeader_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressWavAddHeader_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If bClosedByBackGroundWorker = False Then   'Function AddWav may be stucked, in case of a defect on the DTS stream
 
             If MsgBox("Are you sure to cancel the complete process?", vbYesNo) = vbYes Then
                 glbCancel = True
                 ' Impossible to stop the function called by the background worker in an easy way, like it was done for Demux or Muxing phases
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub

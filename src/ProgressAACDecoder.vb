@@ -31,10 +31,13 @@ Public Class ProgressAACDecoder
         End If
     End Sub
 
-    Private Sub ProgressAACDecoder_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressAACDecoder_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If bClosedByBackGroundWorker = False Then
-            If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Exit Sub
+            If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then
+                e.Cancel = True
+                Exit Sub
+            End If
             Try
                 'Kill or Exit the process
                 Dim p As System.Diagnostics.Process
@@ -117,6 +120,7 @@ Public Class ProgressAACDecoder
             p.BeginOutputReadLine()
         End If
         p.WaitForExit()
+        p.Dispose()
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click

@@ -40,7 +40,7 @@ Public Class ProgressAften
 
     End Sub
 
-    Private Sub ProgressAften_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressAften_FormClosed(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = Microsoft.VisualBasic.MsgBoxResult.Yes Then
                 Try
@@ -54,6 +54,8 @@ Public Class ProgressAften
                 glbCancel = True
                 AudioToolBox.ChangeDirectory(strCurDir)
                 BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
         End If
 
@@ -90,7 +92,7 @@ Public Class ProgressAften
     End Sub
 
     Private Sub RunInBackground(exe As String, bReDirectError As Boolean, args As String)
-        Dim ps As New Process()
+        Using ps As New Process()
 
         ' Redirect the error stream of the child process.
         ps.StartInfo.FileName = exe
@@ -129,6 +131,7 @@ Public Class ProgressAften
         ' RunWorkerCompleted closes the form, so the window stays open exactly as long as the
         ' encoder runs.
         ps.WaitForExit()
+        End Using
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles ButtonStart.Click
@@ -155,7 +158,7 @@ Public Class ProgressAften
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
-        ' Set before Close so FormClosed treats this as a normal finish and skips the cancel
+        ' Set before Close so FormClosing treats this as a normal finish and skips the cancel
         ' prompt.
         bClosedByBackGroundWorker = True
         Me.Close()

@@ -40,19 +40,25 @@ Public Class ProgressAudio
         End If
     End Sub
 
+    Private Sub ProgressAudio_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If Not bClosedByBackGroundWorker Then
+            If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then
+                e.Cancel = True
+            End If
+        End If
+    End Sub
+
     Private Sub ProgressAudio_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
         If Not bClosedByBackGroundWorker Then
-            If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                Try
-                    Dim procToKill As Process = Process.GetProcessById(ProcessId)
-                    procToKill.Kill()
-                Catch Ex As Exception
-                End Try
-                glbCancel = True
-                ChangeDirectory(strCurDir)
-                BackgroundWorker1.CancelAsync()
-            End If
+            Try
+                Dim procToKill As Process = Process.GetProcessById(ProcessId)
+                procToKill.Kill()
+            Catch Ex As Exception
+            End Try
+            glbCancel = True
+            ChangeDirectory(strCurDir)
+            BackgroundWorker1.CancelAsync()
         End If
     End Sub
 
@@ -203,14 +209,24 @@ Public Class ProgressAudio
         Else
             AddHandler Proc.OutputDataReceived, AddressOf OnErrorReceived
         End If
-        Proc.Start()
-        ProcessId = Proc.Id
-        If bReDirectError Then
-            Proc.BeginErrorReadLine()
-        Else
-            Proc.BeginOutputReadLine()
-        End If
-        Proc.WaitForExit()
+        Try
+            Proc.Start()
+            ProcessId = Proc.Id
+            If bReDirectError Then
+                Proc.BeginErrorReadLine()
+            Else
+                Proc.BeginOutputReadLine()
+            End If
+            Proc.WaitForExit()
+        Finally
+            RemoveHandler Proc.Exited, AddressOf OnProcessExited
+            If bReDirectError Then
+                RemoveHandler Proc.ErrorDataReceived, AddressOf OnErrorReceived
+            Else
+                RemoveHandler Proc.OutputDataReceived, AddressOf OnErrorReceived
+            End If
+            Proc.Dispose()
+        End Try
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click
@@ -250,6 +266,12 @@ Public Class ProgressAudio
 
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            ChangeDirectory(strCurDir)
+            glbReturnString = glbReturnString & e.Error.Message & vbCrLf
+            DebugPrint("Eac3to --> " & e.Error.Message)
+            MsgBox(e.Error.Message, MsgBoxStyle.Critical)
+        End If
         bClosedByBackGroundWorker = True
         Me.Close()
     End Sub

@@ -26,10 +26,12 @@ Public Class ProgressCopyFile
         End If
     End Sub
 
-    Private Sub ProgressCopyFile_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressCopyFile_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 glbCancel = True
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub

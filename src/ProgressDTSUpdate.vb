@@ -42,10 +42,13 @@ Public Class ProgressDTSWavUpdate
     ''' Set only by the worker's completion, so that closing does not ask about cancelling.
     ''' </summary>
     Dim bClosedByBackGroundWorker As Boolean = False
-    Private Sub ProgressDTSUpdate_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressDTSUpdate_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", vbYesNo) = MsgBoxResult.Yes Then
                 glbCancel = True
+                Me.BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub
@@ -92,6 +95,10 @@ Public Class ProgressDTSWavUpdate
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
         bClosedByBackGroundWorker = True
+
+        If e.Error IsNot Nothing Then
+            MsgBox("An Error occurred during the fixing of the DTS Header: " + e.Error.Message, MsgBoxStyle.Exclamation, "Error Message")
+        End If
 
         Me.Close()
     End Sub

@@ -39,7 +39,7 @@ Public Class ProgressHCEncoding
 
     End Sub
 
-    Private Sub ProgressHCEncoding_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressHCEncoding_FormClosed(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If bClosedByBackGroundWorker = False Then
 
@@ -53,6 +53,8 @@ Public Class ProgressHCEncoding
                 glbCancel = True
                 ChangeDirectory(strCurDir)
                 BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
 
         End If
@@ -114,7 +116,7 @@ Public Class ProgressHCEncoding
 
     Private Sub RunInBackground(ByVal exe As String, ByVal bReDirectError As Boolean, ByVal args As String)
 
-        Dim p As New Process()
+        Using p As New Process()
 
         p.StartInfo.FileName = exe
 
@@ -148,6 +150,7 @@ Public Class ProgressHCEncoding
         End If
 
         p.WaitForExit()
+        End Using
 
     End Sub
 
@@ -179,6 +182,12 @@ Public Class ProgressHCEncoding
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
 
+        If e.Error IsNot Nothing Then
+            DebugPrint("HCenc --> " & e.Error.Message)
+            MsgBox(e.Error.Message, MsgBoxStyle.Critical, Nothing)
+            glbCancel = True
+            ChangeDirectory(strCurDir)
+        End If
         bClosedByBackGroundWorker = True
         Me.Close()
 

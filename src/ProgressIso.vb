@@ -39,7 +39,7 @@ Public Class ProgressIso
 
     End Sub
 
-    Private Sub ProgressIso_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressIso_FormClosed(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If bClosedByBackGroundWorker = False Then
 
@@ -53,6 +53,8 @@ Public Class ProgressIso
                 glbCancel = True
                 ChangeDirectory(strCurDir)
                 BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
 
         End If
@@ -146,6 +148,7 @@ Public Class ProgressIso
         End If
 
         p.WaitForExit()
+        p.Dispose()
 
     End Sub
 

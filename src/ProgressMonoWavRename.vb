@@ -89,6 +89,7 @@ Public Class ProgressMonoWavRename
             My.Computer.FileSystem.MoveFile(strOldName, strNewName, True)
         Catch ex As Exception
             DebugPrint("Rename Mono Wav --> Error renaming """ & strOldName & """ to """ & strNewName & """")
+            Exit Sub
         End Try
         i = 0
         Do While i <= UBound(glbArrayMonoWavs) And Not bFileRenamed

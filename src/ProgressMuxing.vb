@@ -31,7 +31,7 @@ Public Class ProgressMuxing
         End If
     End Sub
 
-    Private Sub ProgressMuxing_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressMuxing_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker Then Exit Sub
         If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             Try
@@ -43,6 +43,8 @@ Public Class ProgressMuxing
             glbCancel = True
             ChangeDirectory(strCurDir)
             Me.BackgroundWorker1.CancelAsync()
+        Else
+            e.Cancel = True
         End If
     End Sub
 
@@ -120,6 +122,14 @@ Public Class ProgressMuxing
         End If
 
         exeProcess.WaitForExit()
+
+        RemoveHandler exeProcess.Exited, AddressOf OnProcessExited
+        If bReDirectError Then
+            RemoveHandler exeProcess.ErrorDataReceived, AddressOf OnErrorReceived
+        Else
+            RemoveHandler exeProcess.OutputDataReceived, AddressOf OnErrorReceived
+        End If
+        exeProcess.Dispose()
 
     End Sub
 

@@ -34,7 +34,7 @@ Public Class ProgressOgg
         End If
     End Sub
 
-    Private Sub ProgressOgg_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressOgg_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker Then Exit Sub
         If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             Try
@@ -46,6 +46,8 @@ Public Class ProgressOgg
             glbCancel = True
             ChangeDirectory(strCurDir)
             Me.BackgroundWorker1.CancelAsync()
+        Else
+            e.Cancel = True
         End If
     End Sub
 
@@ -123,7 +125,7 @@ Public Class ProgressOgg
                                 ByVal bReDirectError As Boolean,
                                 ByVal args As String)
 
-        Dim exeProcess As New Process()
+        Using exeProcess As New Process()
         exeProcess.StartInfo.FileName = exe
         If args <> "" Then
             exeProcess.StartInfo.Arguments = args
@@ -152,6 +154,7 @@ Public Class ProgressOgg
         End If
 
         exeProcess.WaitForExit()
+        End Using
 
     End Sub
 

@@ -49,7 +49,7 @@ Public Class ProgressQaac
 
     End Sub
 
-    Private Sub ProgressQaac_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressQaac_FormClosed(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         'If the worker thread is active, ask the user if wants to cancel the background thread
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", vbYesNo) = vbYes Then
@@ -65,6 +65,8 @@ Public Class ProgressQaac
                 ChangeDirectory(strCurDir)
                 'And cancel the BackGroundWorker thread
                 BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub
@@ -182,6 +184,7 @@ Public Class ProgressQaac
             sevenZipProcess.BeginOutputReadLine()
         End If
         sevenZipProcess.WaitForExit()
+        sevenZipProcess.Dispose()
 
     End Sub
 

@@ -27,7 +27,7 @@ Public Class ProgressRarExtraction
             End If
         End If
     End Sub
-    Private Sub ProgressRarExtraction_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressRarExtraction_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not bClosedByBackGroundWorker Then
             Dim iRetVal As Integer
             iRetVal = MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo)
@@ -44,6 +44,8 @@ Public Class ProgressRarExtraction
 
                 AudioToolBox.ChangeDirectory(strCurDir)
                 BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub
@@ -87,6 +89,7 @@ Public Class ProgressRarExtraction
 
     Private Sub RunInBackground(ByVal exe As String, ByVal bReDirectError As Boolean, ByVal args As String)
         Dim process As New Process()
+        Try
 
         process.StartInfo.FileName = exe
         If args <> "" Then
@@ -114,6 +117,9 @@ Public Class ProgressRarExtraction
             process.BeginOutputReadLine()
         End If
         process.WaitForExit()
+        Finally
+            process.Dispose()
+        End Try
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click
         BackgroundWorker1.WorkerSupportsCancellation = True
@@ -136,6 +142,11 @@ Public Class ProgressRarExtraction
         AudioToolBox.ChangeDirectory(strCurDir)
     End Sub
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            AudioToolBox.ChangeDirectory(strCurDir)
+            AudioMuxer.glbCancel = True
+            MsgBox(e.Error.Message)
+        End If
         bClosedByBackGroundWorker = True
         Me.Close()     'tell the main thread that the work is complete
     End Sub

@@ -137,7 +137,7 @@ Public Class ProgressSoX
                     Dim pos2 As Integer = InStr(xout.Data, "%")
                     If pos2 <> 0 Then
                         pos1 = InStr(xout.Data, ":")
-                        iProgressCounter = CInt(Round(Val(Mid$(xout.Data, pos1 + 1, pos2 - (pos1 + 1)))))
+                        iProgressCounter = CInt(iProgressTemp + Int((Val(Mid$(xout.Data, pos1 + 1, pos2 - (pos1 + 1))) / 100) * iProgressStep))
                         UpdateProgress()
                     End If
                 End If
@@ -174,6 +174,7 @@ Public Class ProgressSoX
             prc.BeginOutputReadLine()
         End If
         prc.WaitForExit()
+        prc.Dispose()
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click
@@ -205,6 +206,7 @@ Public Class ProgressSoX
         If Not bChangeDirOK Then Return
 
         sw = New StreamWriter(SoXPath & "\sox.log", False, glbLatin1Encoding)
+        Try
 
         columns = Split(glbArgumentString, vbNewLine)
 
@@ -263,6 +265,8 @@ Public Class ProgressSoX
 
             If bDisplayMessage Then
                 TotTrackLength = GetDuration(outfilename)
+            Else
+                TotTrackLength = ""
             End If
             If Not bNoShow Then
                 If bShowOutput Then
@@ -290,7 +294,9 @@ Public Class ProgressSoX
                         DeleteFile(outfilename)
                         My.Computer.FileSystem.MoveFile(outfilenameShow, outfilename, True)
                     Catch ex As Exception
-
+                        sw.WriteLine(ex.Message)
+                        bContinue = False
+                        glbSuccess = False
                     End Try
                 End If
             End If
@@ -301,9 +307,11 @@ Public Class ProgressSoX
             iProgressStep = CInt(Round((i + 1) * iProgressFraction) - iProgressTemp)
         End While
 
-        sw.Close()
+        Finally
+            sw.Close()
 
-        ChangeDirectory(strCurDir)
+            ChangeDirectory(strCurDir)
+        End Try
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted

@@ -35,7 +35,7 @@ Public Class ProgressSurcode
         End If
     End Sub
 
-    Private Sub ProgressSurcode_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressSurcode_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim CancelClose As MsgBoxResult
         Dim CancelProcess As Process 'Hold the process
         If bClosedByBackGroundWorker = False Then
@@ -49,6 +49,8 @@ Public Class ProgressSurcode
                 AudioMuxer.glbCancel = True
                 AudioToolBox.ChangeDirectory(strCurDir)
                 BackgroundWorker1.CancelAsync()
+            Else
+                eventArgs.Cancel = True
             End If
 
         End If
@@ -169,6 +171,7 @@ Public Class ProgressSurcode
 
             End Try
         End If
+        objProcess.Dispose()
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click

@@ -147,6 +147,7 @@ Public Class ProgressWavJoining
         End If
 
         p.WaitForExit()
+        p.Dispose()
     End Sub
 
     Private Function JoinWavs(ByVal xSourceFile As String, ByRef bFirstFile As Boolean, ByRef iStartOfData As Long, ByRef TotalSize As Long, _
@@ -172,9 +173,10 @@ Public Class ProgressWavJoining
         Dim MaxBuf(BUFMAX) As Byte
 
 
+        Dim SourceReader As BinaryReader = Nothing
         Try
             DebugPrint("Joining --> Start joining file """ & xSourceFile & """")
-            Dim SourceReader As New BinaryReader(New StreamReader(xSourceFile).BaseStream)
+            SourceReader = New BinaryReader(New StreamReader(xSourceFile).BaseStream)
             If xSourceFile.ToLower.EndsWith(".w64") Then
                 'never the first file here (that one is decoded): keep the header position of the first file
                 iStartOfData = StartOfData64(SourceReader, iFileSize, StartHeader64, LenHeader64, StartData, ChannelNum, TotalSamples16, TotalSamples32, BitsPerSample, bDSDReplace)
@@ -259,6 +261,8 @@ Public Class ProgressWavJoining
         Catch exbin As Exception
             bRtn = False
             DebugPrint("Joining --> Join error """ & xSourceFile & """ " & exbin.GetBaseException.ToString)
+        Finally
+            If SourceReader IsNot Nothing Then SourceReader.Close()
         End Try
         Return bRtn
     End Function
@@ -397,11 +401,20 @@ Public Class ProgressWavJoining
                     End If
                 Else
                     BinWriter.Close()
+                    If bAdjustedPath = True Then
+                        ChangeDirectory(xCurrentDir)
+                        DeleteFile(glbAppDataPath & "\Encoding\" & "newwav.wav")
+                    End If
                     DeleteFile(glbNameOfOutputFile)
                     MsgBox("An error occurred during the Join process." & vbCrLf & vbCrLf & "No Output file created.", MsgBoxStyle.Exclamation, "Error Message")
                     glbSuccess = False
                 End If
             Catch ex As Exception
+                DebugPrint("Joining --> Join error " & ex.GetBaseException.ToString)
+                If BinWriter IsNot Nothing Then BinWriter.Close()
+                DeleteFile(glbNameOfOutputFile)
+                MsgBox("An error occurred during the Join process." & vbCrLf & vbCrLf & "No Output file created.", MsgBoxStyle.Exclamation, "Error Message")
+                glbSuccess = False
             End Try
         End If
     End Sub

@@ -50,12 +50,13 @@ Public Class ProgressWavMerging
         End If
     End Sub
 
-    Private Sub ProgressWavMerging_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressWavMerging_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not bClosedByBackGroundWorker Then
             Dim iAnswer As Integer = MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo)
             If iAnswer = MsgBoxResult.Yes Then
                 glbCancel = True
             End If
+            e.Cancel = True
         End If
     End Sub
 
@@ -332,7 +333,7 @@ Public Class ProgressWavMerging
                 BinWriter.Write(w64fmt)
 
                 BinWriter.Write(ConvertToLittle8(LenHeader + 24))
-                BinWriter.Write(tmpHeader, StartHeader, LenHeader)
+                BinWriter.Write(tmpHeader, 20, LenHeader)
 
                 BinWriter.Write(w64data)
             Else
@@ -515,6 +516,10 @@ Public Class ProgressWavMerging
 
                 k1 = 0
                 Do While k1 < iBufferSize
+                    If glbCancel Then
+                        BinWriter.Close()
+                        Return (False)
+                    End If
                     For k = 0 To MaximumProcess
                         bEOFreached = WriteBytes(bChannelAvailable(k), CByte(k), k1, iNumBytesPerInput, iNumMainChannels)
                         If Not bEOFreached Then
@@ -548,6 +553,10 @@ Public Class ProgressWavMerging
 
                 k1 = 0
                 Do While k1 < iBytesRemainedToWrite
+                    If glbCancel Then
+                        BinWriter.Close()
+                        Return (False)
+                    End If
                     For k = 0 To MaximumProcess
                         bEOFreached = WriteBytes(bChannelAvailable(k), CByte(k), k1, iNumBytesPerInput, iNumMainChannels)
                         If Not bEOFreached Then

@@ -40,10 +40,13 @@ Public Class ProgressWavSplit
 
     End Sub
 
-    Private Sub ProgressWavSplit_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressWavSplit_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 AudioMuxer.glbCancel = True
+                e.Cancel = BackgroundWorker1.IsBusy
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub
@@ -102,8 +105,8 @@ Public Class ProgressWavSplit
     Private Function ExtractPartWavFile(ByVal BinReader As System.IO.BinaryReader, ByVal xTargetFile As String, ByRef tmpHeader() As Byte, ByVal StartHeader As Long, ByVal LenHeader As Long, _
     ByVal StartOfWavData As Long, ByVal iFrom As Long, ByVal iLength As Long) As Boolean
 
+        Dim binTarget As IO.BinaryWriter = Nothing
         Try
-            Dim binTarget As IO.BinaryWriter
             Dim i As Integer
             Dim cycle_Writes As Integer
             Dim byteArray As Byte()
@@ -160,6 +163,12 @@ Public Class ProgressWavSplit
         Catch ex As Exception
             ExtractPartWavFile = False
             DebugPrint("Wav Split --> Status NOT OK ; Output File: " & xTargetFile)
+            If binTarget IsNot Nothing Then
+                Try
+                    binTarget.Close()
+                Catch
+                End Try
+            End If
         End Try
 
     End Function
@@ -169,7 +178,7 @@ Public Class ProgressWavSplit
         Dim NumCountedBytesPerSec As Long
         Dim NumBlockAlign As Integer
         Dim bIs4GBFile As Boolean = False
-        Dim binSource As IO.BinaryReader
+        Dim binSource As IO.BinaryReader = Nothing
         Dim bOK As Boolean = True
         Dim tmpTrackLength As Long
         Dim f As Integer
@@ -267,6 +276,7 @@ Public Class ProgressWavSplit
 
         Catch ex As Exception
             SplitWavFile = False
+            If binSource IsNot Nothing Then binSource.Close()
         End Try
     End Function
 

@@ -33,11 +33,11 @@ Public Class ProgressWavUpdate
 
     End Sub
 
-    Private Sub ProgressWavUpdate_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressWavUpdate_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' The worker sets this flag before closing, so only a user close asks. Yes sets glbCancel
-        ' for the whole job.
+        ' for the whole job. No keeps the window open.
         If bClosedByBackGroundWorker = False Then
-            If MsgBox("Are you sure to cancel the complete process?", vbYesNo) = MsgBoxResult.Yes Then glbCancel = True
+            If MsgBox("Are you sure to cancel the complete process?", vbYesNo) = MsgBoxResult.Yes Then glbCancel = True Else e.Cancel = True
         End If
     End Sub
 
@@ -86,6 +86,7 @@ Public Class ProgressWavUpdate
                         AudioToolBox.DeleteFile(strOnlyFilename & ".Lsr.wav")
                         My.Computer.FileSystem.MoveFile(strOnlyFilename & ".BL.wav", strOnlyFilename & ".Lsr.wav", True)
                     Catch ex As Exception
+                        MsgBox("An Error occurred during the renaming of the channel files: " & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Error Message")
 
                     End Try
                 Else
@@ -93,6 +94,7 @@ Public Class ProgressWavUpdate
                         AudioToolBox.DeleteFile(strOnlyFilename & ".Ls.wav")
                         My.Computer.FileSystem.MoveFile(strOnlyFilename & ".BL.wav", strOnlyFilename & ".Ls.wav", True)
                     Catch ex As Exception
+                        MsgBox("An Error occurred during the renaming of the channel files: " & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Error Message")
 
                     End Try
                 End If
@@ -106,6 +108,7 @@ Public Class ProgressWavUpdate
                         AudioToolBox.DeleteFile(strOnlyFilename & ".Rsr.wav")
                         My.Computer.FileSystem.MoveFile(strOnlyFilename & ".BR.wav", strOnlyFilename & ".Rsr.wav", True)
                     Catch ex As Exception
+                        MsgBox("An Error occurred during the renaming of the channel files: " & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Error Message")
 
                     End Try
                 Else
@@ -113,6 +116,7 @@ Public Class ProgressWavUpdate
                         AudioToolBox.DeleteFile(strOnlyFilename & ".Rs.wav")
                         My.Computer.FileSystem.MoveFile(strOnlyFilename & ".BR.wav", strOnlyFilename & ".Rs.wav", True)
                     Catch ex As Exception
+                        MsgBox("An Error occurred during the renaming of the channel files: " & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Error Message")
 
                     End Try
                 End If
@@ -124,6 +128,7 @@ Public Class ProgressWavUpdate
                     AudioToolBox.DeleteFile(strOnlyFilename & ".Ls.wav")
                     My.Computer.FileSystem.MoveFile(strOnlyFilename & ".SL.wav", strOnlyFilename & ".Ls.wav", True)
                 Catch ex As Exception
+                    MsgBox("An Error occurred during the renaming of the channel files: " & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Error Message")
 
                 End Try
             End If
@@ -133,6 +138,7 @@ Public Class ProgressWavUpdate
                     AudioToolBox.DeleteFile(strOnlyFilename & ".Rs.wav")
                     My.Computer.FileSystem.MoveFile(strOnlyFilename & ".SR.wav", strOnlyFilename & ".Rs.wav", True)
                 Catch ex As Exception
+                    MsgBox("An Error occurred during the renaming of the channel files: " & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Error Message")
 
                 End Try
             End If
@@ -144,7 +150,7 @@ Public Class ProgressWavUpdate
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
-        ' This must be set before Close, or FormClosed would ask the cancel question.
+        ' This must be set before Close, or FormClosing would ask the cancel question.
         bClosedByBackGroundWorker = True
         Me.Close()
     End Sub

@@ -274,8 +274,11 @@ Partial Public Class SpecWebSettings
         objRect = New System.Drawing.Rectangle(0, 0, iCalc, bmpTemp.Height)
 
         objGraphicSpectrum.FillRectangle(objSolidBrush, objRect)
+        objSolidBrush.Dispose()
 
+        Dim oldImage As Image = Me.PictureBoxRearWidth.Image
         Me.PictureBoxRearWidth.Image = bmpTemp 'display bitmap on the picturebox
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
         objGraphicSpectrum.Dispose() 'Dispose of the GDI+ graphics buffer
 

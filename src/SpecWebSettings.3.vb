@@ -262,7 +262,7 @@ Partial Public Class SpecWebSettings
     Private Sub ShowTextBoxValue(ByRef strTextBoxText As String, ByVal iValue As Integer, ByVal iDivider As Integer)
         'Update Textbox with new gain value
 
-        strTextBoxText = Val(iValue / iDivider).ToString.Trim
+        strTextBoxText = Val(iValue / iDivider).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim
 
         If Not strTextBoxText.Contains(".") Then
             'Append .0 in order to show we are dealing with dB

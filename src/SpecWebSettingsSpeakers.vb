@@ -136,6 +136,7 @@ Public Class SpecWebSettingsSpeakers
         ' Show a small dot at the exact coordinate
         r1 = New Rectangle(p3, New Size(1, 1))
         g1.DrawArc(Pens.Red, r1, 0, 360)
+        myPen.Dispose()
 
 
     End Sub
@@ -169,7 +170,9 @@ Public Class SpecWebSettingsSpeakers
         ShowSpeakerInfo(g1, ImageList1.Images(4), pCenter, dRadius, xLS)
         ShowSpeakerInfo(g1, ImageList1.Images(5), pCenter, dRadius, xRS)
 
+        Dim oldImage As Image = PictureBoxAngles.Image
         PictureBoxAngles.Image = bmp
+        If oldImage IsNot Nothing AndAlso oldImage IsNot SpeakerBitmap Then oldImage.Dispose()
 
         g1.Dispose()
 
@@ -258,6 +261,8 @@ Public Class SpecWebSettingsSpeakers
 
         ' Show the results.
         PictureBoxAngles.Image = SpeakerBitmap
+
+        myPen.Dispose()
 
         g1.Dispose()
 

@@ -110,7 +110,7 @@ Public Class SpecWebSettingsZag
 
 
     Private Sub ShowTextBoxValue(ByRef strTextBoxText As String, ByVal iValue As Int32, ByVal iDivider As Int32)
-        strTextBoxText = Val(iValue / iDivider).ToString().Trim()
+        strTextBoxText = Val(iValue / iDivider).ToString(System.Globalization.CultureInfo.InvariantCulture).Trim()
         If Not strTextBoxText.Contains(".") Then
             strTextBoxText = strTextBoxText + ".0"
         End If

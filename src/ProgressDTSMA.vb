@@ -50,11 +50,13 @@ Public Class ProgressDTSMA
         End If
     End Sub
 
-    Private Sub ProgressDTSMA_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressDTSMA_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not bClosedByBackGroundWorker Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 bForceExit = True
                 AudioMuxer.glbCancel = True
+            Else
+                e.Cancel = True
             End If
         Else
             If Not bOutputFileCreated Then

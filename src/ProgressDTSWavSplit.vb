@@ -38,10 +38,12 @@ Public Class ProgressDTSWavSplit
 
     End Sub
 
-    Private Sub ProgressDTSWavSplit_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressDTSWavSplit_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 AudioMuxer.glbCancel = True
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub

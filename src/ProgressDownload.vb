@@ -29,11 +29,13 @@ Public Class ProgressDownload
         End If
     End Sub
 
-    Private Sub ProgressDownload_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressDownload_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 glbCancel = True
                 ConnectInternet.CancelAsync()
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub

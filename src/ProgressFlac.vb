@@ -43,7 +43,7 @@ Public Class ProgressFlac
         End If
     End Sub
 
-    Private Sub ProgressFlac_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressFlac_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not bClosedByBackGroundWorker Then
             Dim ans As MsgBoxResult
             ans = MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo)
@@ -56,6 +56,8 @@ Public Class ProgressFlac
                 glbCancel = True
                 ChangeDirectory(strCurDir)
                 BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub

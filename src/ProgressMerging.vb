@@ -36,7 +36,7 @@ Public Class ProgressMerging
         End If
     End Sub
 
-    Private Sub ProgressMerging_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressMerging_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not bClosedByBackGroundWorker Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 Try
@@ -47,6 +47,8 @@ Public Class ProgressMerging
                 glbCancel = True
                 ChangeDirectory(strCurDir)
                 BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub

@@ -28,10 +28,12 @@ Public Class ProgressMonoWavRename
         End If
     End Sub
 
-    Private Sub ProgressWavUpdate_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressWavUpdate_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not bClosedByBackGroundWorker Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 glbCancel = True
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub

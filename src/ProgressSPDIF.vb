@@ -48,8 +48,8 @@ Partial Public Class ProgressSPDIF
     End Sub
 
     Private Sub ProgressSPDIF_FormClosed(ByVal sender As Object, _
-                               ByVal e As System.Windows.Forms.FormClosedEventArgs) _
-                               Handles Me.FormClosed
+                               ByVal e As System.Windows.Forms.FormClosingEventArgs) _
+                               Handles Me.FormClosing
 
         If Not bClosedByBackGroundWorker Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
@@ -63,6 +63,8 @@ Partial Public Class ProgressSPDIF
                 glbCancel = True
                 ChangeDirectory(strCurDir)
                 Me.BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
 
         End If

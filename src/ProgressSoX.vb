@@ -44,7 +44,7 @@ Public Class ProgressSoX
         End If
     End Sub
 
-    Private Sub ProgressSoX_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressSoX_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not bClosedByBackGroundWorker Then
             Dim ans As MsgBoxResult
             ans = MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo)
@@ -57,6 +57,8 @@ Public Class ProgressSoX
                 glbCancel = True
                 ChangeDirectory(strCurDir)
                 BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub

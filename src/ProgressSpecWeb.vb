@@ -31,10 +31,13 @@ Public Class ProgressSpecWeb
         End If
     End Sub
 
-    Private Sub ProgressSpecWeb_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressSpecWeb_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If bClosedByBackGroundWorker = False Then
-            If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Exit Sub
+            If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then
+                e.Cancel = True
+                Exit Sub
+            End If
             Try
                 'Kill or Exit the process
                 Dim p As System.Diagnostics.Process

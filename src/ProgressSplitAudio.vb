@@ -44,9 +44,10 @@ Public Class ProgressSplitAudio
         End If
     End Sub
 
-    Private Sub ProgressSplitAudio_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressSplitAudio_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo, Nothing) = MsgBoxResult.No Then
+                e.Cancel = True
             Else
                 Dim parentProcess As System.Diagnostics.Process
                 Try

@@ -45,7 +45,7 @@ Public Class ProgressTagFlac
         End If
     End Sub
 
-    Private Sub ProgressTag_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ProgressTag_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' A close from RunWorkerCompleted must not ask the user.
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
@@ -58,6 +58,8 @@ Public Class ProgressTagFlac
                 glbCancel = True
                 AudioToolBox.ChangeDirectory(strCurDir)
                 BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub

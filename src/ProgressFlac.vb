@@ -162,6 +162,7 @@ Public Class ProgressFlac
             prc.BeginOutputReadLine()
         End If
         prc.WaitForExit()
+        prc.Dispose()
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click

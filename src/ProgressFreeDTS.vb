@@ -150,6 +150,7 @@ Public Class ProgressFreeDTS
             p.BeginOutputReadLine()
         End If
         p.WaitForExit()
+        p.Dispose()
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click

@@ -156,6 +156,7 @@ Public Class ProgressMerging
             process_hidden.BeginOutputReadLine()
         End If
         process_hidden.WaitForExit()
+        process_hidden.Dispose()
     End Sub
 
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonStart.Click

@@ -164,6 +164,7 @@ Partial Public Class ProgressSPDIF
             proc.BeginOutputReadLine()
         End If
         proc.WaitForExit()
+        proc.Dispose()
 
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click

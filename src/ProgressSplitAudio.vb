@@ -200,6 +200,7 @@ Public Class ProgressSplitAudio
 
         ' wait for exit
         proc.WaitForExit()
+        proc.Dispose()
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click

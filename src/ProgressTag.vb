@@ -154,6 +154,7 @@ Public Class ProgressTagFlac
 
         ' The worker blocks here, so metaflac calls run strictly one after another.
         p.WaitForExit()
+        p.Dispose()
 
     End Sub
 

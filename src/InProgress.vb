@@ -37,7 +37,7 @@ Public Class ProgressTsMuxing
         End If
     End Sub
 
-    Private Sub ProgressTsMuxing_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressTsMuxing_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", vbYesNo) = vbYes Then
@@ -252,7 +252,7 @@ Public Class ProgressWavAddHeader
     End Sub
 
     ' Closing event : if the form is closed by the BackGroundWorker completion, not asked for confirmation
-    Private Sub ProgressWavAddHeader_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressWavAddHeader_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If bClosedByBackGroundWorker = False Then   'Function AddWav may be stucked, in case of a defect on the DTS stream
 

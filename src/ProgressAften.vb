@@ -40,7 +40,7 @@ Public Class ProgressAften
 
     End Sub
 
-    Private Sub ProgressAften_FormClosed(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressAften_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = Microsoft.VisualBasic.MsgBoxResult.Yes Then
                 Try

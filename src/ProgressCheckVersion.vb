@@ -27,7 +27,7 @@ Public Class ProgressCheckVersion
         End If
     End Sub
 
-    Private Sub ProgressProgressCheckVersion_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressCheckVersion_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 glbCancel = True
@@ -38,7 +38,7 @@ Public Class ProgressCheckVersion
     End Sub
 
 
-    Private Sub ProgressProgressCheckVersion_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ProgressCheckVersion_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Font = System.Drawing.SystemFonts.MessageBoxFont
         Dim dblX, dblY As Double
 
@@ -89,7 +89,7 @@ Public Class ProgressCheckVersion
         Me.Close()
     End Sub
 
-    Private Sub ProgressProgressCheckVersion_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub ProgressCheckVersion_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         If Me.Owner IsNot Nothing Then
             If Me.WindowState = FormWindowState.Minimized Then
                 glbWindowMinimized = True

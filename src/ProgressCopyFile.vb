@@ -26,7 +26,7 @@ Public Class ProgressCopyFile
         End If
     End Sub
 
-    Private Sub ProgressCopyFile_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressCopyFile_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 glbCancel = True

@@ -39,7 +39,7 @@ Public Class ProgressHCEncoding
 
     End Sub
 
-    Private Sub ProgressHCEncoding_FormClosed(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressHCEncoding_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If bClosedByBackGroundWorker = False Then
 

@@ -39,7 +39,7 @@ Public Class ProgressIso
 
     End Sub
 
-    Private Sub ProgressIso_FormClosed(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressIso_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If bClosedByBackGroundWorker = False Then
 

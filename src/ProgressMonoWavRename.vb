@@ -28,7 +28,7 @@ Public Class ProgressMonoWavRename
         End If
     End Sub
 
-    Private Sub ProgressWavUpdate_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressMonoWavRename_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not bClosedByBackGroundWorker Then
             If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 glbCancel = True
@@ -38,7 +38,7 @@ Public Class ProgressMonoWavRename
         End If
     End Sub
 
-    Private Sub ProgressWavUpdate_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ProgressMonoWavRename_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' reset the font in case it got messed up in the designer
         Me.Font = System.Drawing.SystemFonts.MessageBoxFont()
         ' position the form
@@ -173,7 +173,7 @@ Public Class ProgressMonoWavRename
         Me.Close()
     End Sub
 
-    Private Sub ProgressWavUpdate_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub ProgressMonoWavRename_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         If Owner IsNot Nothing Then
             If WindowState = FormWindowState.Minimized Then
                 glbWindowMinimized = True

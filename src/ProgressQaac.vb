@@ -49,7 +49,7 @@ Public Class ProgressQaac
 
     End Sub
 
-    Private Sub ProgressQaac_FormClosed(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressQaac_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         'If the worker thread is active, ask the user if wants to cancel the background thread
         If bClosedByBackGroundWorker = False Then
             If MsgBox("Are you sure to cancel the complete process?", vbYesNo) = vbYes Then

@@ -27,7 +27,7 @@ Public Class ProgressRarExtraction
             End If
         End If
     End Sub
-    Private Sub ProgressRarExtraction_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressRarExtraction_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not bClosedByBackGroundWorker Then
             Dim iRetVal As Integer
             iRetVal = MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo)

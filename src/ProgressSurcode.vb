@@ -35,7 +35,7 @@ Public Class ProgressSurcode
         End If
     End Sub
 
-    Private Sub ProgressSurcode_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressSurcode_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim CancelClose As MsgBoxResult
         Dim CancelProcess As Process 'Hold the process
         If bClosedByBackGroundWorker = False Then

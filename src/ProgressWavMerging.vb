@@ -50,7 +50,7 @@ Public Class ProgressWavMerging
         End If
     End Sub
 
-    Private Sub ProgressWavMerging_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ProgressWavMerging_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not bClosedByBackGroundWorker Then
             Dim iAnswer As Integer = MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo)
             If iAnswer = MsgBoxResult.Yes Then

@@ -1,6 +1,6 @@
-' J12 Audio conversion (Tools > Audio Conversion, AudioToolBox): one test per conversion button, then the rules they
+' Audio conversion (Tools > Audio Conversion, AudioToolBox): one test per conversion button, then the rules they
 ' rest on (input formats, overwrite, target names, encoder checks, the eac3to log parser, DTS frame checks);
-' J13 AC3/DTS to SPDIF Wav/Flac (Tools > Convert AC-3 or DTS to SPDIF, ConvertToSPDIF)
+' AC3/DTS to SPDIF Wav/Flac (Tools > Convert AC-3 or DTS to SPDIF, ConvertToSPDIF)
 Imports AM = AudioMuxer.AudioMuxer
 Imports TB = AudioMuxer.AudioToolBox
 
@@ -82,7 +82,7 @@ Public Class ConversionTests
 
 #End Region
 
-#Region "J12 one test per conversion button"
+#Region "One test per conversion button"
     ' WAV button, resampled to 48 kHz and raised to 24 bits; the file's nodes and the log report tell the result
     <Fact>
     Public Sub WavButtonWritesResampled24BitWavAndReportsIt()
@@ -249,7 +249,7 @@ Public Class ConversionTests
     End Sub
 #End Region
 
-#Region "J12 rules"
+#Region "Conversion rules"
     ' Only the listed audio types are taken; AAC/M4A/MP4 only when qaac and the Nero decoder are both set
     <Fact>
     Public Sub DropTakesAudioTypesOnlyAndAacOnlyWithQaacAndNero()
@@ -429,7 +429,7 @@ Public Class ConversionTests
     End Sub
 #End Region
 
-#Region "J13 AC3/DTS to SPDIF"
+#Region "AC3/DTS to SPDIF"
     ' AC3 and DTS files chosen, Export To Flac: one SPDIF FLAC each; decoded, its samples are the IEC 61937 stream
     ' of the source; the temporary SPDIF WAVs are gone
     <Fact>

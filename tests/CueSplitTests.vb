@@ -1,4 +1,4 @@
-' J06 CUE / chapter split: an audio file + a .cue or OGG chapter .txt -> chapter nodes; "Split In Files" -> one file
+' CUE / chapter split: an audio file + a .cue or OGG chapter .txt -> chapter nodes; "Split In Files" -> one file
 ' per track (WAV splitter, or mkvmerge + eac3to); options Export To Flac, Re-Tag, Rename, Use Current.
 Public Class CueSplitTests
 

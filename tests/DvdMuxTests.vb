@@ -1,4 +1,4 @@
-' J07 Mux to DVD-Video: RunMuxer with output DVD -> VIDEO_TS (BatchMux/MuxMan), slides encoded (HCenc) or blank video
+' Mux to DVD-Video: RunMuxer with output DVD -> VIDEO_TS (BatchMux/MuxMan), slides encoded (HCenc) or blank video
 ' (7z) with text subtitles, ISO (ImgBurn), one output per CUE entry; and the rules it rests on
 Imports AM = AudioMuxer.AudioMuxer
 

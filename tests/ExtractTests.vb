@@ -1,5 +1,5 @@
-' J14 Extract audio from Blu-ray (Tools > Extract Audio From Blu-ray, AudioBD), J15 from DVD-Video (AudioDVDV) and
-' J16 from MKV/MKA (AudioMKV): the source listed through eac3to, the chosen track extracted and added to the main list;
+' Extract audio from Blu-ray (Tools > Extract Audio From Blu-ray, AudioBD), from DVD-Video (AudioDVDV) and
+' from MKV/MKA (AudioMKV): the source listed through eac3to, the chosen track extracted and added to the main list;
 ' then the rules they rest on (the eac3to stream list, input forms, options, wrong input refused, nothing chosen).
 Public Class ExtractTests
 
@@ -124,7 +124,7 @@ Public Class ExtractTests
     End Function
 #End Region
 
-#Region "J14 Blu-ray"
+#Region "Blu-ray"
     ' index.bdmv chosen: its one playlist is listed with the chapters and the audio tracks (not the video); the AC3
     ' track is extracted with the playlist's chapters into the main list
     <Fact>
@@ -227,7 +227,7 @@ Public Class ExtractTests
     End Sub
 #End Region
 
-#Region "J15 DVD-Video"
+#Region "DVD-Video"
     ' VIDEO_TS.IFO chosen: its one title set is listed with the audio tracks; the MP2 track is extracted into the main list
     <Fact>
     Public Sub DvdAudioTrackIsExtractedIntoTheMainList()
@@ -297,7 +297,7 @@ Public Class ExtractTests
     End Sub
 #End Region
 
-#Region "J16 MKV"
+#Region "MKV"
     ' An MKV dropped on the list: its tracks and chapter count listed; the AC3 track extracted by eac3to with the
     ' file's chapters into the main list
     <Fact>

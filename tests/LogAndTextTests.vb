@@ -1,5 +1,5 @@
-' J20 Convert a CUE file's text format (Tools > Convert Text Format of CUE File -> DialogConvertText) and
-' J11 Logs and About (Show Logfile -> DialogLogReport, Debug Log Alt+D -> debug.log, About box)
+' Convert a CUE file's text format (Tools > Convert Text Format of CUE File -> DialogConvertText) and
+' Logs and About (Show Logfile -> DialogLogReport, Debug Log Alt+D -> debug.log, About box)
 Public Class LogAndTextTests
 
     Private Shared ReadOnly Latin1 As Text.Encoding = Text.Encoding.GetEncoding(28591)

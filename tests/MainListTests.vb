@@ -1,4 +1,4 @@
-' J02 Add audio files, J03 Arrange the audio list, J04 Images, J05 Edit the selected entry: the main window's lists
+' Add audio files, Arrange the audio list, Images, Edit the selected entry: the main window's lists
 Imports AM = AudioMuxer.AudioMuxer
 
 Public Class MainListTests
@@ -102,7 +102,7 @@ Public Class MainListTests
     End Sub
 #End Region
 
-#Region "J02 Add audio files"
+#Region "Add audio files"
     <Fact>
     Public Sub DroppedFilesGetOneNodeEachWithInfoTagsSizeAndPreview()
         Dim w = Wav("a")
@@ -191,7 +191,7 @@ Public Class MainListTests
     End Sub
 #End Region
 
-#Region "J03 Arrange the audio list"
+#Region "Arrange the audio list"
     <Fact>
     Public Sub UpDownDeleteAndClearArrangeTheList()
         Dim a = Wav("a"), b = Wav("b"), c = Wav("c")
@@ -278,7 +278,7 @@ Public Class MainListTests
     End Sub
 #End Region
 
-#Region "J04 Images"
+#Region "Images"
     <Fact>
     Public Sub DroppedImagesCanBeMovedCopiedDeletedAndCleared()
         Dim red = Image("red.png", "red"), blue = Image("blue.jpg", "blue")
@@ -368,7 +368,7 @@ Public Class MainListTests
     End Sub
 #End Region
 
-#Region "J05 Edit the selected entry"
+#Region "Edit the selected entry"
     <Fact>
     Public Sub EditChangesTheTagsOfTheSelectedFile()
         Add(Wav("a"), Wav("b"))

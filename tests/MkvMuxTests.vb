@@ -1,4 +1,4 @@
-' J08 Mux to MKV: RunMuxer with output MKV -> .mkv (mkvmerge) with chapters and images; split in files; export of the
+' Mux to MKV: RunMuxer with output MKV -> .mkv (mkvmerge) with chapters and images; split in files; export of the
 ' MKV to FLAC, Wav/CDWav (+ CD), AAC/ALAC, DTSWav, AVCHD/Blu-ray (+ ISO)
 Imports AM = AudioMuxer.AudioMuxer
 

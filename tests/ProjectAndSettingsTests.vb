@@ -1,4 +1,4 @@
-' J09 Project (File menu), J10 Application settings (AudioMuxer.ini), J22 Version check at the start
+' Project (File menu), Application settings (AudioMuxer.ini), Version check at the start
 Imports AM = AudioMuxer.AudioMuxer
 
 Public Class ProjectAndSettingsTests
@@ -44,7 +44,7 @@ Public Class ProjectAndSettingsTests
     End Property
 #End Region
 
-#Region "J09 Project"
+#Region "Project"
     <Fact>
     Public Sub ProjectIsSavedMarkedClearedAndLoadedBack()
         Dim m = MainWindow()
@@ -147,7 +147,7 @@ Public Class ProjectAndSettingsTests
     End Sub
 #End Region
 
-#Region "J10 Application settings"
+#Region "Application settings"
     ' Opens Application > Settings, runs the action on the dialog, then presses Save (or Cancel)
     Private Shared Sub Settings(ByVal m As AM, ByVal action As Action(Of AppSettings), Optional ByVal save As Boolean = True)
         Run(Sub()
@@ -351,7 +351,7 @@ Public Class ProjectAndSettingsTests
     End Sub
 #End Region
 
-#Region "J22 Version check"
+#Region "Version check"
     <Fact>
     Public Sub StartWithAutoUpdateChecksQuietlyAndGoesOn()
         Dim m = MainWindow()

@@ -1,4 +1,4 @@
-' J21 SpecWeb settings and playback: SpecWebSettings with its Gains, Speakers and Zag dialogs, opened from the Audio
+' SpecWeb settings and playback: SpecWebSettings with its Gains, Speakers and Zag dialogs, opened from the Audio
 ' Conversion tool and from Application > Settings; SpecWeb ini files (per audio file, default, Open/Save As); Play/Stop
 Imports AM = AudioMuxer.AudioMuxer
 

@@ -1,4 +1,4 @@
-' J01 Start: the install check, the ini and the title
+' Start: the install check, the ini and the title
 Public Class StartTests
 
     <Fact>

@@ -1,4 +1,4 @@
-' J17 Join WAV/FLAC files, J18 Merge mono files, J19 Change volume; and the WAV/W64 header rules they rest on
+' Join WAV/FLAC files, Merge mono files, Change volume; and the WAV/W64 header rules they rest on
 Imports System.Reflection
 
 Public Class WavToolsTests
@@ -71,7 +71,7 @@ Public Class WavToolsTests
         Return listed
     End Function
 
-#Region "J17 Join"
+#Region "Join"
     <Fact>
     Public Sub JoinTwoWavsInTheUsersOrder()
         Dim d = NewFolder()
@@ -93,7 +93,7 @@ Public Class WavToolsTests
         Assert.Equal(Raw(b).Concat(Raw(a)), Raw(output))
     End Sub
 
-    ' GAPS 6 row 21: a Wave64 file after a Wav file is read as Wave64, not dropped
+    ' A Wave64 file after a Wav file is read as Wave64, not dropped
     <Fact>
     Public Sub JoinW64AfterWav()
         Dim d = NewFolder()
@@ -130,7 +130,7 @@ Public Class WavToolsTests
     End Sub
 #End Region
 
-#Region "J18 Merge"
+#Region "Merge"
     ' Selects mono files in AudioMerge, picks the layout and output type, then merges (answering the output name if given)
     Private Shared Sub Merge(ByVal layout As String, ByVal flac As Boolean, ByVal output As String, ByVal files() As String, Optional ByVal group As Action(Of AudioGroupFiles) = Nothing)
         UseTool(Of AudioMerge)("MergeMonoWavsToWavOrFlacToolStripMenuItem", Sub(f)
@@ -212,7 +212,7 @@ Public Class WavToolsTests
     End Sub
 #End Region
 
-#Region "J19 Volume"
+#Region "Volume"
     ' Opens AudioVolume, loads the file through its Select File button, then runs the steps on the window
     Private Shared Sub Volume(ByVal file As String, ByVal steps As Action(Of AudioVolume))
         UseTool(Of AudioVolume)("ChangeVolumeOfWavOrFlacFileToolStripMenuItem", Sub(f)
@@ -294,7 +294,7 @@ Public Class WavToolsTests
         Assert.Equal(0, results)
     End Sub
 
-    ' GAPS 6 row 24: Save Result before any volume change leaves the file (and its tags) as it was
+    ' Save Result before any volume change leaves the file (and its tags) as it was
     <Fact>
     Public Sub VolumeSaveResultWithoutAResultKeepsTheFile()
         Dim d = NewFolder()

@@ -507,7 +507,7 @@ Partial Public Class AudioToolBox
 
     Private Sub CheckBoxSpecWeb_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxSpecWeb.CheckedChanged
         If glbCheckBoxSpecWeb <> CheckBoxSpecWeb.Checked Then
-            Dim HardResetChomakey As Boolean = True
+            Dim bAcceptChange As Boolean = True
             If CheckBoxSpecWeb.Checked Then
                 ' Check the input files of all node that they are all stereo files
                 If Not AllStereoInputFiles() Then
@@ -515,12 +515,12 @@ Partial Public Class AudioToolBox
                    vbCrLf + "Press Yes to automatically update the list or No to keep the list as it is and to return.", MsgBoxStyle.YesNo, "Warning") = MsgBoxResult.Yes Then
                         UpdateListToStereoFiles()
                     Else
-                        HardResetChomakey = False
+                        bAcceptChange = False
                     End If
                 End If
             End If
 
-            If HardResetChomakey Then
+            If bAcceptChange Then
                 glbCheckBoxSpecWeb = CheckBoxSpecWeb.Checked
                 If Not glbCheckBoxSpecWeb And glbCheckBoxSpecWebResample Then
                     CheckBoxSpecWebResample.Checked = False

@@ -710,8 +710,8 @@ Partial Public Class AudioToolBox
 
 
         iFileLength = brDTS.BaseStream.Length
-        Dim iStartCaluclatedPosition As Long
-        iStartCaluclatedPosition = 44
+        Dim iStartCalculatedPosition As Long
+        iStartCalculatedPosition = 44
 
         iReadPosition = 44
 
@@ -719,15 +719,15 @@ Partial Public Class AudioToolBox
         Dim xStructureInError As boolean
         xSyncWordFound = False
         xStructureInError = False
-        Do Until iStartCaluclatedPosition >= iFileLength Or xStructureInError
-            If (iStartCaluclatedPosition + 5 <= iFileLength) Then
+        Do Until iStartCalculatedPosition >= iFileLength Or xStructureInError
+            If (iStartCalculatedPosition + 5 <= iFileLength) Then
                 brDTS.BaseStream.Seek(iReadPosition, SeekOrigin.Current)
                 brDTS.BaseStream.Read(xByte, 0, 6)
                 If xByte(0) = &HFF And xByte(1) = &H1F And xByte(2) = 0 And xByte(3) = &HE8 And (xByte(4) And &HF0) = &HF0 And xByte(5) = &H7 Then
                     xSyncWordFound = True
                     iReadPosition = 4090
-                    iStartCaluclatedPosition = iStartCaluclatedPosition + 4096
-                    If iStartCaluclatedPosition > iFileLength Then
+                    iStartCalculatedPosition = iStartCalculatedPosition + 4096
+                    If iStartCalculatedPosition > iFileLength Then
                         xStructureInError = True
                     End If
                 Else

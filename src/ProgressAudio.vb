@@ -41,24 +41,20 @@ Public Class ProgressAudio
     End Sub
 
     Private Sub ProgressAudio_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+
         If Not bClosedByBackGroundWorker Then
-            If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then
+            If MsgBox("Are you sure to cancel the complete process?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                Try
+                    Dim procToKill As Process = Process.GetProcessById(ProcessId)
+                    procToKill.Kill()
+                Catch Ex As Exception
+                End Try
+                glbCancel = True
+                ChangeDirectory(strCurDir)
+                BackgroundWorker1.CancelAsync()
+            Else
                 e.Cancel = True
             End If
-        End If
-    End Sub
-
-    Private Sub ProgressAudio_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-
-        If Not bClosedByBackGroundWorker Then
-            Try
-                Dim procToKill As Process = Process.GetProcessById(ProcessId)
-                procToKill.Kill()
-            Catch Ex As Exception
-            End Try
-            glbCancel = True
-            ChangeDirectory(strCurDir)
-            BackgroundWorker1.CancelAsync()
         End If
     End Sub
 
@@ -209,24 +205,15 @@ Public Class ProgressAudio
         Else
             AddHandler Proc.OutputDataReceived, AddressOf OnErrorReceived
         End If
-        Try
-            Proc.Start()
-            ProcessId = Proc.Id
-            If bReDirectError Then
-                Proc.BeginErrorReadLine()
-            Else
-                Proc.BeginOutputReadLine()
-            End If
-            Proc.WaitForExit()
-        Finally
-            RemoveHandler Proc.Exited, AddressOf OnProcessExited
-            If bReDirectError Then
-                RemoveHandler Proc.ErrorDataReceived, AddressOf OnErrorReceived
-            Else
-                RemoveHandler Proc.OutputDataReceived, AddressOf OnErrorReceived
-            End If
-            Proc.Dispose()
-        End Try
+        Proc.Start()
+        ProcessId = Proc.Id
+        If bReDirectError Then
+            Proc.BeginErrorReadLine()
+        Else
+            Proc.BeginOutputReadLine()
+        End If
+        Proc.WaitForExit()
+        Proc.Dispose()
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click

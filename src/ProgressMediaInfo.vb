@@ -40,16 +40,9 @@ Public Class ProgressMediaInfo
     End Sub
 
     Dim bClosedByBackGroundWorker As Boolean = False
-    Dim bCancelConfirmed As Boolean = False
     Private Sub ProgressMediaInfo_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bClosedByBackGroundWorker = False Then
-            bCancelConfirmed = (MsgBox("Are you sure to cancel the complete process?", vbYesNo) = MsgBoxResult.Yes)
-            e.Cancel = Not bCancelConfirmed
-        End If
-    End Sub
-    Private Sub ProgressMediaInfo_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        If bClosedByBackGroundWorker = False Then
-            If bCancelConfirmed Then
+            If MsgBox("Are you sure to cancel the complete process?", vbYesNo) = MsgBoxResult.Yes Then
                 ' Killing the tool lets WaitForExit return on the worker thread. The exception is
                 ' ignored when the process has already ended or was never started.
                 Try
@@ -64,6 +57,8 @@ Public Class ProgressMediaInfo
                 ' restore.
                 AudioToolBox.ChangeDirectory(strCurDir)
                 BackgroundWorker1.CancelAsync()
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub

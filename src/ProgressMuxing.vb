@@ -122,13 +122,6 @@ Public Class ProgressMuxing
         End If
 
         exeProcess.WaitForExit()
-
-        RemoveHandler exeProcess.Exited, AddressOf OnProcessExited
-        If bReDirectError Then
-            RemoveHandler exeProcess.ErrorDataReceived, AddressOf OnErrorReceived
-        Else
-            RemoveHandler exeProcess.OutputDataReceived, AddressOf OnErrorReceived
-        End If
         exeProcess.Dispose()
 
     End Sub

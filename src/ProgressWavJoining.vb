@@ -315,7 +315,7 @@ Public Class ProgressWavJoining
                 xCurrentDir = Environment.CurrentDirectory
                 iProgressStep = 100 / (iHighestIdx + 1)
                 iProgressCounter = 0
-                Do While i <= iHighestIdx And bProceed = True
+                Do While i <= iHighestIdx And bProceed = True And glbCancel = False
                     glbReturnString = ""
                     If bAdjustedPath = True Then
                         xWavFormat = GetMediaInfo(lstLines(i), "format", False, False)
@@ -375,7 +375,7 @@ Public Class ProgressWavJoining
                     i = i + 1
                     iProgressCounter = Round(i * iProgressStep)
                 Loop
-                If bProceed = True And TotalSize > 0 Then
+                If bProceed = True And TotalSize > 0 And glbCancel = False Then
                     'start modifying last cells
                     'first modification
                     If bW64Processing = True Then
@@ -408,7 +408,7 @@ Public Class ProgressWavJoining
                         DeleteFile(glbAppDataPath & "\Encoding\" & "newwav.wav")
                     End If
                     DeleteFile(glbNameOfOutputFile)
-                    MsgBox("An error occurred during the Join process." & vbCrLf & vbCrLf & "No Output file created.", MsgBoxStyle.Exclamation, "Error Message")
+                    If glbCancel = False Then MsgBox("An error occurred during the Join process." & vbCrLf & vbCrLf & "No Output file created.", MsgBoxStyle.Exclamation, "Error Message")
                     glbSuccess = False
                 End If
             Catch ex As Exception

@@ -114,6 +114,27 @@ Public Class WavToolsTests
         Assert.Equal(Raw(a).Concat(Raw(b)), Raw(output))
     End Sub
 
+    ' Closing the progress window and answering Yes stops the join: the files left are not decoded, no output stays
+    <Fact>
+    Public Sub JoinCancelledLeavesNoOutput()
+        Dim d = NewFolder()
+        Dim files = Enumerable.Range(1, 4).Select(Function(i) Sine(Path.Combine(d, i & ".flac"), 1, 440 * i)).ToArray()
+        Dim output = Path.Combine(d, "joined.w64")
+        Answer = DialogResult.Yes
+        Try
+            Run(Sub() WhenShown(Of ProgressWavJoining)(Sub(p) p.Close()))
+            Join(output, files)
+            ' the worker ends after the file it is joining
+            Dim waited = Stopwatch.StartNew()
+            Do While File.Exists(output) And waited.ElapsedMilliseconds < 10000
+                Threading.Thread.Sleep(200)
+            Loop
+        Finally
+            Answer = DialogResult.OK
+        End Try
+        Assert.False(File.Exists(output))
+    End Sub
+
     <Fact>
     Public Sub JoinRefusesFlacAfterWav()
         Dim d = NewFolder()

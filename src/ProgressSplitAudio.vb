@@ -235,6 +235,7 @@ Public Class ProgressSplitAudio
         Next
 
         For iTemp1 As Integer = 0 To iNumFiles
+            If glbCancel Then Exit For
             Dim strArguments As String = """" + strInputFile(iTemp1) + """ 1: """ + strOutputFile(iTemp1) + """"
             If glbStandardWav Then
                 strArguments = strArguments + " -simple"

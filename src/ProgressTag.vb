@@ -56,7 +56,6 @@ Public Class ProgressTagFlac
                 Catch ex As Exception
                 End Try
                 glbCancel = True
-                AudioToolBox.ChangeDirectory(strCurDir)
                 BackgroundWorker1.CancelAsync()
             Else
                 e.Cancel = True
@@ -202,8 +201,8 @@ Public Class ProgressTagFlac
         iProgressStep = 100.0 / (iMaxFiles + 1)
         iProgressCounter = 0
         IFileNames = 0
-        ' glbCancel is checked only between files, so a cancel takes effect after the current
-        ' metaflac call ends.
+        ' glbCancel is checked only between files, so after a cancel the current file's remaining
+        ' metaflac calls still run, here in the SoX folder (the directory is changed back below).
         While IFileNames <= iMaxFiles And glbCancel = False
             ' A file with no matching line in strTagNames is skipped but still counts toward the
             ' step size.

@@ -22,6 +22,10 @@ Partial Public Class AudioToolBox
                         AudioMuxer.GetWindowThreadProcessId(ptr, processid)
                         p = Process.GetProcessById(processid)
                         p.Kill()
+                    Catch ex As System.ComponentModel.Win32Exception
+                        ' it cannot be ended (e.g. access denied): back to the Audio Conversion tool
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error message")
+                        Return True
                     Catch ex As Exception
                         ' do nothing
                     End Try

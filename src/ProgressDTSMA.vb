@@ -110,10 +110,16 @@ Public Class ProgressDTSMA
             (e.FullPath.EndsWith(".xml")) And
             xmlQueueFile = "") Then
             xmlQueueFile = e.FullPath
-            xmlFile.Load(xmlQueueFile)
-            AudioMuxer.glbNameOfDTSHDFile = xmlFile.SelectSingleNode("job/savetodirectory/text()").Value &
-                xmlFile.SelectSingleNode("job/savetofilename/text()").Value &
-                xmlFile.SelectSingleNode("job/filetype/text()").Value
+            Try
+                xmlFile.Load(xmlQueueFile)
+                AudioMuxer.glbNameOfDTSHDFile = xmlFile.SelectSingleNode("job/savetodirectory/text()").Value &
+                    xmlFile.SelectSingleNode("job/savetofilename/text()").Value &
+                    xmlFile.SelectSingleNode("job/filetype/text()").Value
+            Catch ex As Exception
+                ' still being written or locked by the encoder: read it at its next change
+                xmlQueueFile = ""
+                Exit Sub
+            End Try
             DisplayText(AudioMuxer.glbNameOfDTSHDFile)
             ProgressBar1.Visible = True
             AudioMuxer.SetWindowPos(MainWindow, AudioMuxer.HWND_TOP, 0, 0, 0, 0, 67)
@@ -227,6 +233,8 @@ Public Class ProgressDTSMA
                     Else
                         Exit Sub
                     End If
+                Else
+                    Exit Sub
                 End If
             End If
             While SuiteWindow = 0
@@ -254,7 +262,7 @@ Public Class ProgressDTSMA
             rctSuite.Right = 0
             rctSuite.Bottom = 0
 
-            Do While (rctSuite.Left = 0)
+            Do While (rctSuite.Left = 0) And (rctSuite.Right = 0)
                 Thread.Sleep(500)
                 AudioMuxer.GetWindowRect(SuiteWindow, rctSuite)
             Loop

@@ -64,6 +64,16 @@ Public Module Ui
         uiThread.IsBackground = True
         uiThread.Start()
         ready.WaitOne()
+        ' End the UI thread before the runner unloads the tests' domain: Mono's abort of a thread that paints stalls the unload
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub()
+                                                             host.BeginInvoke(New Action(Sub()
+                                                                                             For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                                                                 f.Dispose()
+                                                                                             Next
+                                                                                             Application.ExitThread()
+                                                                                         End Sub))
+                                                             uiThread.Join(10000)
+                                                         End Sub
     End Sub
 
     ' Mono shows a message box as a form of its own: answer it as the test said
